@@ -33,8 +33,8 @@ Partial Public Class frmDBbreakdown
             End If
 
             'if the user asked for bio saves then honor it
-            If String.Compare(Lagoon.ReadRegValue(Microsoft.Win32.RegistryHive.CurrentUser, "SOFTWARE\FensaRel\Odessa\options", "biosave", "").ToString, "True", True) = 0 Then
-                SavePath = Lagoon.ReadRegValue(Microsoft.Win32.RegistryHive.CurrentUser, _
+            If String.Compare(Lagoon.ReadRegValue(Microsoft.Win32.RegistryHive.LocalMachine, "SOFTWARE\FensaRel\Odessa\options", "biosave", "").ToString, "True", True) = 0 Then
+                SavePath = Lagoon.ReadRegValue(Microsoft.Win32.RegistryHive.LocalMachine, _
                                 "SOFTWARE\FensaRel\Odessa\options", "biosavepath", "").ToString
             Else
                 folderDlg = New System.Windows.Forms.FolderBrowserDialog

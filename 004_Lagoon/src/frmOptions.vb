@@ -8,7 +8,7 @@ Public Class frmOptions
     ''' <summary>
     ''' Used when the stored path is empty, when saving an empty box, and by Restore Defaults.
     ''' </summary>
-    Private defaultBioPath As String = sAppPAth & "\rpt_temp"
+    Private defaultBioPath As String = sAppPAth & "/rpt_temp"
 
     Public Sub New()
         MyBase.New()

@@ -46,30 +46,30 @@ Friend Module SaveDataGridToHTML
                     logo = "DOGeneratorLogo.jpg"
                     ' The logo is copied only when it is missing, so an existing copy is reused.
                     If Not File.Exists(Common.sAppPAth & Common.tempfolderpath & "/" & "DOGeneratorLogo.jpg") Then
-                        File.Copy(Common.sAppPAth & "\includes\DOGeneratorLogo.jpg", Common.sAppPAth & Common.tempfolderpath & "\DOGeneratorLogo.jpg", True)
+                        File.Copy(Common.sAppPAth & "/includes/DOGeneratorLogo.jpg", Common.sAppPAth & Common.tempfolderpath & "/DOGeneratorLogo.jpg", True)
                     End If
                 Case LCase("uc")
                     logo = "ReportGeneratorLogo.jpg"
                     If Not File.Exists(Common.sAppPAth & Common.tempfolderpath & "/" & "ReportGeneratorLogo.jpg") Then
-                        File.Copy(Common.sAppPAth & "\includes\ReportGeneratorLogo.jpg", Common.sAppPAth & Common.tempfolderpath & "\ReportGeneratorLogo.jpg", True)
+                        File.Copy(Common.sAppPAth & "/includes/ReportGeneratorLogo.jpg", Common.sAppPAth & Common.tempfolderpath & "/ReportGeneratorLogo.jpg", True)
                     End If
                 Case LCase("t")
                     logo = "ReportGeneratorLogo.jpg"
                     If Not File.Exists(Common.sAppPAth & Common.tempfolderpath & "/" & "ReportGeneratorLogo.jpg") Then
-                        File.Copy(Common.sAppPAth & "\includes\ReportGeneratorLogo.jpg", Common.sAppPAth & Common.tempfolderpath & "\ReportGeneratorLogo.jpg", True)
+                        File.Copy(Common.sAppPAth & "/includes/ReportGeneratorLogo.jpg", Common.sAppPAth & Common.tempfolderpath & "/ReportGeneratorLogo.jpg", True)
                     End If
                 Case Else
                     logo = "ReportGeneratorLogo.jpg"
 
                     If Not File.Exists(Common.sAppPAth & Common.tempfolderpath & "/" & "ReportGeneratorLogo.jpg") Then
-                        File.Copy(Common.sAppPAth & "\includes\ReportGeneratorLogo.jpg", Common.sAppPAth & Common.tempfolderpath & "\ReportGeneratorLogo.jpg", True)
+                        File.Copy(Common.sAppPAth & "/includes/ReportGeneratorLogo.jpg", Common.sAppPAth & Common.tempfolderpath & "/ReportGeneratorLogo.jpg", True)
                     End If
 
             End Select
 
 
             ' FileMode.Create overwrites any earlier report with the same name.
-            ofile = New System.IO.FileStream(Common.sAppPAth & Common.tempfolderpath & "\" & fn, FileMode.Create)
+            ofile = New System.IO.FileStream(Common.sAppPAth & Common.tempfolderpath & "/" & fn, FileMode.Create)
             osw = New System.IO.StreamWriter(ofile)
             osw.AutoFlush = True
             ' The whole page is built in memory and written in one call.
@@ -84,7 +84,7 @@ Friend Module SaveDataGridToHTML
             Dim Save As DialogResult = MessageBox.Show("Do you want to view the file now?", "Action", MessageBoxButtons.YesNo)
 
             If Save = DialogResult.Yes Then
-                troot = "file:///" & Common.sAppPAth & Common.tempfolderpath & "\" & fn
+                troot = "file:///" & Common.sAppPAth & Common.tempfolderpath & "/" & fn
                 browser = Common.BioBrowserName
                 ' An empty or unlisted browser name opens the URL with the shell's default
                 ' handler. Listed browsers get the quoted URL as their argument.

@@ -34,8 +34,8 @@ Public Class registersql
         srv = Replace(srv, "\", "@")
         Dim infoResults As Boolean
         Dim infostr As String
-        Dim lpath As String = CStr(sAppPAth & "\c7f\lconfig_") & CStr(srv & ".c7f")
-        Dim ppath As String = CStr(sAppPAth & "\c7f\pconfig_") & CStr(srv & ".c7f")
+        Dim lpath As String = CStr(sAppPAth & "/c7f/lconfig_") & CStr(srv & ".c7f")
+        Dim ppath As String = CStr(sAppPAth & "/c7f/pconfig_") & CStr(srv & ".c7f")
 
         Dim sr As StreamWriter
         Dim sw As StreamWriter

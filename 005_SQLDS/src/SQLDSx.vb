@@ -23,7 +23,7 @@ Public Class SQLDSx
     ''' executable. The ErrorLogPath setter replaces it.
     ''' </summary>
     Friend sAppPAth As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location)
-    Friend mLogPath As String = sAppPAth.ToString & "\ErrorLog.txt"
+    Friend mLogPath As String = sAppPAth.ToString & "/ErrorLog.txt"
     Friend appname As String = "SQLDS"
 
     Private mServer As String = String.Empty
