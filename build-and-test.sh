@@ -1,5 +1,6 @@
 #!/usr/bin/env bash
-# Installs what is missing, builds every part and runs every test under Mono inside Xvfb.
+# Installs what is missing, starts the SQL Server stand-in (stubs/standin.sh), builds every part
+# and runs every test under Mono inside Xvfb.
 # Prints the closing line "N passed, N failed".
 set -eu
 cd "$(dirname "$0")"
@@ -11,7 +12,13 @@ if [ -n "$need" ]; then
   apt-get update -qq
   DEBIAN_FRONTEND=noninteractive apt-get install -y -qq $need >/dev/null
 fi
-dotnet build Backend.slnx -nologo -v q
+bash stubs/standin.sh
+set -a
+. stubs/standin.env
+KRB5_CONFIG="$PWD/stubs/krb5.conf"
+KRB5CCNAME="FILE:$STANDIN_STATE/krb5cc"
+set +a
+dotnet build Backend.slnx -nologo -v q -clp:ErrorsOnly
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 result=$(mktemp)
 set +e

@@ -32,3 +32,10 @@ Friend Class Dialogs
         tmr.Dispose()
     End Sub
 End Class
+
+Friend Module UI
+    ''' <summary>Calls a form's own event handler, as the event would.</summary>
+    Friend Sub Raise(ByVal target As Object, ByVal handler As String, ByVal sender As Object, ByVal e As EventArgs)
+        target.GetType().GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, New Object() {sender, e})
+    End Sub
+End Module

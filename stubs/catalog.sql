@@ -1,0 +1,110 @@
+-- SQL Server stand-in (stub): the system views, functions and procedures of SQL Server that this
+-- project's SQL reads, computed from PostgreSQL's own catalog. Each SQL Server database is a
+-- schema of one PostgreSQL database; schema dbo holds the views of the current database
+-- (current_schema()), master the server's, msdb the job and backup tables.
+CREATE SCHEMA IF NOT EXISTS dbo;
+CREATE SCHEMA IF NOT EXISTS master;
+CREATE SCHEMA IF NOT EXISTS msdb;
+CREATE EXTENSION IF NOT EXISTS citext SCHEMA dbo;
+
+-- Creation times, recorded as objects are made.
+CREATE TABLE IF NOT EXISTS dbo.object_created (
+    classid oid NOT NULL, objid oid NOT NULL, crdate timestamp NOT NULL DEFAULT localtimestamp,
+    PRIMARY KEY (classid, objid));
+CREATE OR REPLACE FUNCTION dbo.record_created() RETURNS event_trigger LANGUAGE plpgsql SECURITY DEFINER AS $$
+BEGIN
+    INSERT INTO dbo.object_created (classid, objid)
+    SELECT classid, objid FROM pg_event_trigger_ddl_commands() WHERE command_tag LIKE 'CREATE%'
+    ON CONFLICT DO NOTHING;
+END $$;
+DROP EVENT TRIGGER IF EXISTS record_created;
+CREATE EVENT TRIGGER record_created ON ddl_command_end EXECUTE FUNCTION dbo.record_created();
+
+-- Functions and operators of T-SQL.
+CREATE OR REPLACE FUNCTION dbo.textplus(text, text) RETURNS text LANGUAGE sql IMMUTABLE AS 'SELECT $1 || $2';
+DROP OPERATOR IF EXISTS dbo.+ (text, text);
+CREATE OPERATOR dbo.+ (LEFTARG = text, RIGHTARG = text, FUNCTION = dbo.textplus);
+CREATE OR REPLACE FUNCTION dbo.getdate() RETURNS timestamp LANGUAGE sql STABLE AS 'SELECT localtimestamp';
+CREATE OR REPLACE FUNCTION dbo.isnull(anyelement, anyelement) RETURNS anyelement LANGUAGE sql IMMUTABLE AS 'SELECT coalesce($1, $2)';
+CREATE OR REPLACE FUNCTION dbo.user_name(integer) RETURNS text LANGUAGE sql STABLE AS
+    $$SELECT CASE WHEN $1 = 1 THEN 'dbo' ELSE (SELECT rolname::text FROM pg_roles WHERE oid = $1::oid) END$$;
+CREATE OR REPLACE FUNCTION dbo.user_name() RETURNS text LANGUAGE sql STABLE AS 'SELECT current_user::text';
+
+-- sysobjects: tables, views, procedures, functions, triggers, keys, checks and defaults.
+CREATE OR REPLACE VIEW dbo.sysobjects AS
+WITH o AS (
+    SELECT c.relname::text AS name, c.oid AS id, CASE c.relkind WHEN 'v' THEN 'V' ELSE 'U' END AS xtype,
+           0::oid AS parent_obj, 'pg_class'::regclass::oid AS cls
+      FROM pg_class c JOIN pg_namespace n ON n.oid = c.relnamespace
+     WHERE n.nspname = current_schema() AND c.relkind IN ('r', 'p', 'v')
+    UNION ALL
+    SELECT p.proname::text, p.oid,
+           CASE WHEN p.prokind = 'p' THEN 'P' WHEN p.proretset AND l.lanname = 'sql' THEN 'IF'
+                WHEN p.proretset THEN 'TF' ELSE 'FN' END, 0::oid, 'pg_proc'::regclass::oid
+      FROM pg_proc p JOIN pg_namespace n ON n.oid = p.pronamespace JOIN pg_language l ON l.oid = p.prolang
+     WHERE n.nspname = current_schema() AND p.prokind IN ('f', 'p')
+       AND p.prorettype NOT IN ('trigger'::regtype, 'event_trigger'::regtype)
+    UNION ALL
+    SELECT t.tgname::text, t.oid, 'TR', t.tgrelid, 'pg_trigger'::regclass::oid
+      FROM pg_trigger t JOIN pg_class c ON c.oid = t.tgrelid JOIN pg_namespace n ON n.oid = c.relnamespace
+     WHERE n.nspname = current_schema() AND NOT t.tgisinternal
+    UNION ALL
+    SELECT k.conname::text, k.oid, CASE k.contype WHEN 'p' THEN 'PK' WHEN 'f' THEN 'F' WHEN 'c' THEN 'C' ELSE 'UQ' END,
+           k.conrelid, 'pg_constraint'::regclass::oid
+      FROM pg_constraint k JOIN pg_namespace n ON n.oid = k.connamespace
+     WHERE n.nspname = current_schema() AND k.contype IN ('p', 'f', 'c', 'u')
+    UNION ALL
+    SELECT ('DF_' || c.relname || '_' || a.attname)::text, d.oid, 'D', d.adrelid, 'pg_attrdef'::regclass::oid
+      FROM pg_attrdef d JOIN pg_class c ON c.oid = d.adrelid JOIN pg_namespace n ON n.oid = c.relnamespace
+      JOIN pg_attribute a ON a.attrelid = d.adrelid AND a.attnum = d.adnum
+     WHERE n.nspname = current_schema())
+SELECT o.name::dbo.citext AS name, o.id::integer AS id, o.xtype::dbo.citext AS xtype, 1 AS uid, 1 AS status,
+       coalesce(own.crdate, parent.crdate) AS crdate, o.parent_obj::integer AS parent_obj, o.xtype::dbo.citext AS type
+  FROM o
+  LEFT JOIN dbo.object_created own ON own.classid = o.cls AND own.objid = o.id
+  LEFT JOIN dbo.object_created parent ON parent.classid = 'pg_class'::regclass AND parent.objid = o.parent_obj;
+
+-- syscomments: the text of views, procedures, functions and triggers.
+CREATE OR REPLACE VIEW dbo.syscomments AS
+SELECT s.id, 1::smallint AS colid, 0 AS encrypted,
+       CASE WHEN s.xtype = 'V' THEN 'CREATE VIEW ' || s.name || ' AS' || pg_get_viewdef(s.id::oid)
+            WHEN s.xtype = 'TR' THEN pg_get_triggerdef(s.id::oid)
+            ELSE pg_get_functiondef(s.id::oid) END AS text
+  FROM dbo.sysobjects s WHERE s.xtype IN ('V', 'P', 'FN', 'IF', 'TF', 'TR');
+
+CREATE OR REPLACE FUNCTION dbo.object_id(text) RETURNS integer LANGUAGE sql STABLE AS
+    $$SELECT id FROM dbo.sysobjects WHERE name = split_part($1, '.', array_length(string_to_array($1, '.'), 1))::dbo.citext LIMIT 1$$;
+CREATE OR REPLACE FUNCTION dbo.object_name(integer) RETURNS text LANGUAGE sql STABLE AS
+    'SELECT name::text FROM dbo.sysobjects WHERE id = $1';
+
+-- master: the databases and the server's attributes.
+CREATE OR REPLACE VIEW master.sysdatabases AS
+SELECT n.nspname::dbo.citext AS name, n.oid::integer AS dbid, 539 AS version, 80 AS cmptlevel, 0 AS status,
+       pg_get_userbyid(n.nspowner)::text AS owner, r.crdate
+  FROM pg_namespace n
+  LEFT JOIN dbo.object_created r ON r.classid = 'pg_namespace'::regclass AND r.objid = n.oid
+ WHERE n.nspname NOT LIKE 'pg\_%' AND n.nspname NOT IN ('information_schema', 'public', 'dbo');
+
+CREATE OR REPLACE VIEW master.spt_server_info AS
+SELECT * FROM (VALUES
+    (1, 'DBMS_NAME'::text, 'PostgreSQL'::text),
+    (2, 'DBMS_VER', version()),
+    (12, 'MAX_OWNER_NAME_LENGTH', current_setting('max_identifier_length')),
+    (18, 'COLLATION_SEQ', (SELECT datcollate::text FROM pg_database WHERE datname = current_database())),
+    (500, 'SYS_SPROC_VERSION', '8.00.' || current_setting('server_version_num'))
+) AS v(attribute_id, attribute_name, attribute_value);
+
+-- DBCC SQLPERF(LOGSPACE): the write-ahead log, which every database shares.
+CREATE OR REPLACE FUNCTION dbo.dbcc_sqlperf(text)
+RETURNS TABLE ("Database Name" text, "Log Size (MB)" double precision, "Log Space Used (%)" double precision, "Status" integer)
+LANGUAGE sql STABLE SECURITY DEFINER AS $$
+    SELECT d.name::text, w.mb, w.used, 0
+      FROM master.sysdatabases d,
+           (SELECT sum(size) / 1048576.0 AS mb,
+                   100.0 * pg_wal_lsn_diff(pg_current_wal_lsn(), (pg_control_checkpoint()).redo_lsn) / nullif(sum(size), 0) AS used
+              FROM pg_ls_waldir()) w
+     WHERE upper($1) = 'LOGSPACE'
+     ORDER BY d.name$$;
+
+GRANT USAGE ON SCHEMA dbo, master, msdb TO PUBLIC;
+GRANT SELECT ON ALL TABLES IN SCHEMA dbo, master, msdb TO PUBLIC;
