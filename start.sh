@@ -1,7 +1,17 @@
 #!/usr/bin/env bash
-# Builds the program and starts it, inside Xvfb where there is no display.
+# Starts the SQL Server stand-in (stubs/standin.sh), builds the program and starts it, inside
+# Xvfb where there is no display.
 set -eu
 cd "$(dirname "$0")"
+for p in mono-complete xvfb xdg-utils; do
+  dpkg -s "$p" >/dev/null 2>&1 || { apt-get update -qq; DEBIAN_FRONTEND=noninteractive apt-get install -y -qq mono-complete xvfb xdg-utils >/dev/null; break; }
+done
+bash stubs/standin.sh
+set -a
+. stubs/standin.env
+KRB5_CONFIG="$PWD/stubs/krb5.conf"
+KRB5CCNAME="FILE:$STANDIN_STATE/krb5cc"
+set +a
 dotnet build 004_Lagoon/src/Lagoon.vbproj -nologo -v q -clp:ErrorsOnly
 cd 004_Lagoon/src/bin/Debug/net48
 if [ -n "${DISPLAY:-}" ]; then exec mono Lagoon.exe; fi
