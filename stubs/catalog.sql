@@ -69,13 +69,126 @@ CREATE OR REPLACE VIEW dbo.syscomments AS
 SELECT s.id, 1::smallint AS colid, 0 AS encrypted,
        CASE WHEN s.xtype = 'V' THEN 'CREATE VIEW ' || s.name || ' AS' || pg_get_viewdef(s.id::oid)
             WHEN s.xtype = 'TR' THEN pg_get_triggerdef(s.id::oid)
+            WHEN s.xtype = 'D' THEN (SELECT pg_get_expr(d.adbin, d.adrelid) FROM pg_attrdef d WHERE d.oid = s.id::oid)
             ELSE pg_get_functiondef(s.id::oid) END AS text
-  FROM dbo.sysobjects s WHERE s.xtype IN ('V', 'P', 'FN', 'IF', 'TF', 'TR');
+  FROM dbo.sysobjects s WHERE s.xtype IN ('V', 'P', 'FN', 'IF', 'TF', 'TR', 'D');
 
 CREATE OR REPLACE FUNCTION dbo.object_id(text) RETURNS integer LANGUAGE sql STABLE AS
     $$SELECT id FROM dbo.sysobjects WHERE name = split_part($1, '.', array_length(string_to_array($1, '.'), 1))::dbo.citext LIMIT 1$$;
 CREATE OR REPLACE FUNCTION dbo.object_name(integer) RETURNS text LANGUAGE sql STABLE AS
     'SELECT name::text FROM dbo.sysobjects WHERE id = $1';
+
+-- syscolumns: the columns of tables and views, and the parameters of procedures and functions.
+CREATE OR REPLACE VIEW dbo.syscolumns AS
+SELECT a.attrelid::integer AS id, a.attname::dbo.citext AS name, a.attnum::integer AS colid,
+       a.atttypid::integer AS xtype, a.atttypid::integer AS xusertype,
+       coalesce(information_schema._pg_char_max_length(a.atttypid, a.atttypmod), a.attlen)::integer AS length,
+       information_schema._pg_numeric_precision(a.atttypid, a.atttypmod) AS prec,
+       information_schema._pg_numeric_scale(a.atttypid, a.atttypmod) AS scale,
+       (NOT a.attnotnull)::integer AS isnullable, coalesce(d.oid, 0)::integer AS cdefault, 0 AS domain, 0 AS isoutparam
+  FROM pg_attribute a JOIN pg_class c ON c.oid = a.attrelid JOIN pg_namespace n ON n.oid = c.relnamespace
+  LEFT JOIN pg_attrdef d ON d.adrelid = a.attrelid AND d.adnum = a.attnum
+ WHERE n.nspname = current_schema() AND c.relkind IN ('r', 'p', 'v') AND a.attnum > 0 AND NOT a.attisdropped
+UNION ALL
+SELECT p.oid::integer, ('@' || coalesce(p.proargnames[k.n], 'p' || k.n))::dbo.citext, k.n::integer,
+       k.t::integer, k.t::integer, t.typlen::integer,
+       information_schema._pg_numeric_precision(k.t, -1), information_schema._pg_numeric_scale(k.t, -1),
+       1, 0, 0, (coalesce(p.proargmodes[k.n], 'i') IN ('o', 'b'))::integer
+  FROM pg_proc p JOIN pg_namespace n ON n.oid = p.pronamespace
+  CROSS JOIN LATERAL unnest(coalesce(p.proallargtypes, p.proargtypes::oid[])) WITH ORDINALITY AS k(t, n)
+  JOIN pg_type t ON t.oid = k.t
+ WHERE n.nspname = current_schema() AND p.prokind IN ('f', 'p');
+
+CREATE OR REPLACE VIEW dbo.systypes AS
+SELECT format_type(t.oid, NULL)::dbo.citext AS name, t.oid::integer AS xtype, t.oid::integer AS xusertype, t.typlen::integer AS length
+  FROM pg_type t WHERE t.typisdefined;
+
+-- Exact row count of a table.
+CREATE OR REPLACE FUNCTION dbo.row_count(oid) RETURNS bigint LANGUAGE plpgsql STABLE AS $$
+DECLARE n bigint;
+BEGIN
+    EXECUTE format('SELECT count(*) FROM %s', $1::regclass) INTO n;
+    RETURN n;
+END $$;
+
+-- sysindexes: indid 0 is the table itself (rows and pages of the table with its indexes),
+-- 2 and up its indexes. Sizes in 8 KB pages.
+CREATE OR REPLACE VIEW dbo.sysindexes AS
+SELECT c.oid::integer AS id, 0 AS indid, c.relname::dbo.citext AS name, dbo.row_count(c.oid) AS rows,
+       (pg_total_relation_size(c.oid) / 8192)::integer AS reserved, (pg_total_relation_size(c.oid) / 8192)::integer AS used,
+       (pg_relation_size(c.oid) / 8192)::integer AS dpages
+  FROM pg_class c JOIN pg_namespace n ON n.oid = c.relnamespace
+ WHERE n.nspname = current_schema() AND c.relkind IN ('r', 'p')
+UNION ALL
+SELECT x.indrelid::integer, (1 + row_number() OVER (PARTITION BY x.indrelid ORDER BY x.indexrelid))::integer,
+       i.relname::dbo.citext, dbo.row_count(x.indrelid),
+       (pg_relation_size(i.oid) / 8192)::integer, (pg_relation_size(i.oid) / 8192)::integer, (pg_relation_size(i.oid) / 8192)::integer
+  FROM pg_index x JOIN pg_class i ON i.oid = x.indexrelid JOIN pg_namespace n ON n.oid = i.relnamespace
+ WHERE n.nspname = current_schema();
+
+CREATE OR REPLACE VIEW dbo.sysforeignkeys AS
+SELECT k.oid::integer AS constid, k.conrelid::integer AS fkeyid, k.confrelid::integer AS rkeyid,
+       k.conkey[i]::integer AS fkey, k.confkey[i]::integer AS rkey, i::integer AS keyno
+  FROM pg_constraint k JOIN pg_namespace n ON n.oid = k.connamespace
+  CROSS JOIN LATERAL generate_subscripts(k.conkey, 1) AS i
+ WHERE n.nspname = current_schema() AND k.contype = 'f';
+
+-- sysdepends: views on what their rules read, routines on what their bodies use, triggers on
+-- their tables.
+CREATE OR REPLACE VIEW dbo.sysdepends AS
+SELECT DISTINCT r.ev_class::integer AS id, d.refobjid::integer AS depid
+  FROM pg_depend d JOIN pg_rewrite r ON r.oid = d.objid
+ WHERE d.classid = 'pg_rewrite'::regclass AND d.refclassid = 'pg_class'::regclass AND d.refobjid <> r.ev_class
+UNION
+SELECT d.objid::integer, d.refobjid::integer FROM pg_depend d
+ WHERE d.classid = 'pg_proc'::regclass AND d.refclassid IN ('pg_class'::regclass, 'pg_proc'::regclass)
+UNION
+SELECT t.oid::integer, t.tgrelid::integer FROM pg_trigger t WHERE NOT t.tgisinternal;
+
+-- sysusers: the roles that may use the current database.
+CREATE OR REPLACE VIEW dbo.sysusers AS
+SELECT r.oid::integer AS uid, r.rolname::dbo.citext AS name, r.rolcanlogin::integer AS islogin,
+       (NOT r.rolcanlogin)::integer AS issqlrole, 1 AS hasdbaccess, r.rolsuper::integer AS isadmin
+  FROM pg_roles r
+ WHERE r.rolname NOT LIKE 'pg\_%' AND has_schema_privilege(r.oid, current_schema(), 'USAGE');
+
+-- sysprotects: the permissions granted on the database's tables, views and routines.
+CREATE OR REPLACE VIEW dbo.sysprotects AS
+WITH acl AS (
+    SELECT c.oid, (aclexplode(c.relacl)).* FROM pg_class c JOIN pg_namespace n ON n.oid = c.relnamespace
+     WHERE n.nspname = current_schema() AND c.relkind IN ('r', 'p', 'v')
+    UNION ALL
+    SELECT p.oid, (aclexplode(p.proacl)).* FROM pg_proc p JOIN pg_namespace n ON n.oid = p.pronamespace
+     WHERE n.nspname = current_schema())
+SELECT acl.oid::integer AS id, acl.grantee::integer AS uid,
+       CASE acl.privilege_type WHEN 'SELECT' THEN 193 WHEN 'INSERT' THEN 195 WHEN 'DELETE' THEN 196
+            WHEN 'UPDATE' THEN 197 WHEN 'REFERENCES' THEN 26 WHEN 'EXECUTE' THEN 224 ELSE 0 END AS action,
+       CASE WHEN acl.is_grantable THEN 204 ELSE 205 END AS protecttype, acl.grantor::integer AS grantor
+  FROM acl WHERE acl.grantee <> acl.grantor;
+
+CREATE OR REPLACE FUNCTION dbo.user_id(text) RETURNS integer LANGUAGE sql STABLE AS
+    'SELECT oid::integer FROM pg_roles WHERE lower(rolname) = lower($1)';
+CREATE OR REPLACE FUNCTION dbo.objectproperty(integer, text) RETURNS integer LANGUAGE sql STABLE AS $$
+    SELECT CASE lower($2) WHEN 'execisinserttrigger' THEN (t.tgtype & 4 <> 0)::integer
+                          WHEN 'execisdeletetrigger' THEN (t.tgtype & 8 <> 0)::integer
+                          WHEN 'execisupdatetrigger' THEN (t.tgtype & 16 <> 0)::integer END
+      FROM pg_trigger t WHERE t.oid = $1::oid$$;
+CREATE OR REPLACE FUNCTION dbo.stats_date(integer, integer) RETURNS timestamp LANGUAGE sql STABLE AS
+    'SELECT greatest(last_analyze, last_autoanalyze)::timestamp FROM pg_stat_all_tables WHERE relid = $1::oid';
+
+-- sp_helpindex: a table's indexes with their kind and keys.
+CREATE OR REPLACE FUNCTION dbo.sp_helpindex(text)
+RETURNS TABLE (index_name text, index_description text, index_keys text) LANGUAGE sql STABLE AS $$
+    SELECT i.relname::text,
+           CASE WHEN x.indisclustered THEN 'clustered' ELSE 'nonclustered' END
+           || CASE WHEN x.indisunique THEN ', unique' ELSE '' END
+           || CASE WHEN x.indisprimary THEN ', primary key' ELSE '' END || ' located on PRIMARY',
+           (SELECT string_agg(a.attname::text, ', ' ORDER BY k.n)
+              FROM unnest(x.indkey::int2[]) WITH ORDINALITY AS k(attnum, n)
+              JOIN pg_attribute a ON a.attrelid = x.indrelid AND a.attnum = k.attnum)
+      FROM pg_index x JOIN pg_class i ON i.oid = x.indexrelid
+     WHERE x.indrelid = dbo.object_id($1)::oid
+     ORDER BY 1$$;
 
 -- master: the databases and the server's attributes.
 CREATE OR REPLACE VIEW master.sysdatabases AS

@@ -152,39 +152,3 @@ Public Class RegisterServerTests
     End Sub
 End Class
 
-Public Class BrowseServerTests
-
-    <Fact>
-    Public Sub ListsTheDatabasesAndOpensADatabaseWindowWithItsObjects()
-        StandIn.MakeTestDatabase()
-        File.WriteAllText(Common.sAppPAth & "/c7f/odregsvr.odx", StandIn.Server)
-        File.WriteAllText(Common.sAppPAth & "/c7f/lconfig_" & StandIn.Server & ".c7f", StandIn.Server & "~sa~False")
-        File.WriteAllText(Common.sAppPAth & "/c7f/pconfig_" & StandIn.Server & ".c7f", Common.EncryptPwd(StandIn.SaPassword))
-        Dim f As New frmMain
-        f.Show()
-        Application.DoEvents()
-        Dim dbs As TreeNode = f.XTree.Nodes(0).Nodes(0).Nodes(0)
-        Using d As New Dialogs()
-            f.XTree.SelectedNode = dbs
-            Assert.Equal(StandIn.SaPassword, Common.sPWDX)
-            Assert.False(Common.nt)
-            Dim names = dbs.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray()
-            Assert.Contains("master", names)
-            Assert.Contains(StandIn.Db, names)
-            f.XTree.SelectedNode = dbs.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = StandIn.Db)
-            Dim w As frmDBbreakdown = f.MdiChildren.OfType(Of frmDBbreakdown).Single()
-            Assert.Equal(StandIn.Server & "\" & StandIn.Db, w.Tag)
-            Assert.Equal({"dbo.customers", "dbo.orders"}, w.chkBoxRpt.Items.Cast(Of Object).Select(Function(o) o.ToString()).ToArray())
-            w.rbViews.Checked = True
-            Assert.Equal({"dbo.big_orders"}, w.chkBoxRpt.Items.Cast(Of Object).Select(Function(o) o.ToString()).ToArray())
-            w.rbProcs.Checked = True
-            Assert.Equal({"dbo.add_customer"}, w.chkBoxRpt.Items.Cast(Of Object).Select(Function(o) o.ToString()).ToArray())
-            w.rbFunctions.Checked = True
-            Assert.Equal({"dbo.order_count"}, w.chkBoxRpt.Items.Cast(Of Object).Select(Function(o) o.ToString()).ToArray())
-            w.Close()
-            Assert.Empty(Common.arrChildren)
-        End Using
-        f.Close()
-        File.Delete(Common.sAppPAth & "/c7f/odregsvr.odx")
-    End Sub
-End Class

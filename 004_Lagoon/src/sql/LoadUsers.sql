@@ -1,0 +1,2 @@
+SET NOCOUNT ON
+SELECT name FROM sysusers WHERE islogin = 1 ORDER BY name

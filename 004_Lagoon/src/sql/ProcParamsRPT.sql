@@ -1,0 +1,6 @@
+SET NOCOUNT ON
+SELECT c.name AS 'Column_Name', t.name AS 'DataType', c.length AS 'length', c.prec AS 'Precision',
+       c.colid AS 'Column_Order', CASE c.isnullable WHEN 1 THEN 'Yes' ELSE 'No' END AS 'Allow_Nulls'
+FROM syscolumns c INNER JOIN systypes t ON t.xusertype = c.xusertype
+WHERE c.id = OBJECT_ID('?') AND c.isoutparam = 0
+ORDER BY c.colid
