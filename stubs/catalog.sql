@@ -19,6 +19,9 @@ BEGIN
 END $$;
 DROP EVENT TRIGGER IF EXISTS record_created;
 CREATE EVENT TRIGGER record_created ON ddl_command_end EXECUTE FUNCTION dbo.record_created();
+-- master and msdb are made just before the trigger, when the stand-in is first set up.
+INSERT INTO dbo.object_created (classid, objid)
+SELECT 'pg_namespace'::regclass, oid FROM pg_namespace WHERE nspname IN ('master', 'msdb') ON CONFLICT DO NOTHING;
 
 -- Functions and operators of T-SQL.
 CREATE OR REPLACE FUNCTION dbo.textplus(text, text) RETURNS text LANGUAGE sql IMMUTABLE AS 'SELECT $1 || $2';
@@ -218,6 +221,130 @@ LANGUAGE sql STABLE SECURITY DEFINER AS $$
               FROM pg_ls_waldir()) w
      WHERE upper($1) = 'LOGSPACE'
      ORDER BY d.name$$;
+
+-- Date functions of T-SQL; the translation quotes the date part.
+CREATE OR REPLACE FUNCTION dbo.datepart_interval(text) RETURNS interval LANGUAGE sql IMMUTABLE AS $$
+    SELECT CASE lower($1) WHEN 'yy' THEN interval '1 year' WHEN 'yyyy' THEN interval '1 year' WHEN 'year' THEN interval '1 year'
+        WHEN 'mm' THEN interval '1 month' WHEN 'm' THEN interval '1 month' WHEN 'month' THEN interval '1 month'
+        WHEN 'wk' THEN interval '1 week' WHEN 'ww' THEN interval '1 week' WHEN 'week' THEN interval '1 week'
+        WHEN 'dd' THEN interval '1 day' WHEN 'd' THEN interval '1 day' WHEN 'day' THEN interval '1 day'
+        WHEN 'hh' THEN interval '1 hour' WHEN 'hour' THEN interval '1 hour'
+        WHEN 'mi' THEN interval '1 minute' WHEN 'n' THEN interval '1 minute' WHEN 'minute' THEN interval '1 minute'
+        WHEN 'ss' THEN interval '1 second' WHEN 's' THEN interval '1 second' WHEN 'second' THEN interval '1 second' END$$;
+CREATE OR REPLACE FUNCTION dbo.dateadd(text, integer, timestamp) RETURNS timestamp LANGUAGE sql IMMUTABLE AS
+    'SELECT $3 + $2 * dbo.datepart_interval($1)';
+-- The number of date part boundaries crossed between two times, as T-SQL counts them.
+CREATE OR REPLACE FUNCTION dbo.datediff(text, timestamp, timestamp) RETURNS integer LANGUAGE sql IMMUTABLE AS $$
+    SELECT CASE WHEN dbo.datepart_interval($1) = interval '1 year' THEN extract(year FROM $3) - extract(year FROM $2)
+                WHEN dbo.datepart_interval($1) = interval '1 month' THEN
+                     (extract(year FROM $3) - extract(year FROM $2)) * 12 + extract(month FROM $3) - extract(month FROM $2)
+                WHEN dbo.datepart_interval($1) = interval '1 week' THEN (date_trunc('week', $3)::date - date_trunc('week', $2)::date) / 7
+                WHEN dbo.datepart_interval($1) = interval '1 day' THEN $3::date - $2::date
+                ELSE extract(epoch FROM date_trunc(CASE WHEN dbo.datepart_interval($1) = interval '1 hour' THEN 'hour'
+                                                        WHEN dbo.datepart_interval($1) = interval '1 minute' THEN 'minute' ELSE 'second' END, $3)
+                                      - date_trunc(CASE WHEN dbo.datepart_interval($1) = interval '1 hour' THEN 'hour'
+                                                        WHEN dbo.datepart_interval($1) = interval '1 minute' THEN 'minute' ELSE 'second' END, $2))
+                     / extract(epoch FROM dbo.datepart_interval($1)) END::integer$$;
+CREATE OR REPLACE FUNCTION dbo.db_name(integer) RETURNS text LANGUAGE sql STABLE AS
+    'SELECT nspname::text FROM pg_namespace WHERE oid = $1::oid';
+CREATE OR REPLACE FUNCTION dbo.db_name() RETURNS text LANGUAGE sql STABLE AS 'SELECT current_schema()::text';
+
+-- master: the connections (the stand-in records each client's database, host and program),
+-- their locks and their last statement.
+CREATE TABLE IF NOT EXISTS master.client_info (pid integer PRIMARY KEY, dbname text, hostname text, program_name text);
+GRANT INSERT, UPDATE, SELECT ON master.client_info TO PUBLIC;
+CREATE OR REPLACE VIEW master.sysprocesses AS
+SELECT a.pid AS spid, coalesce((SELECT oid FROM pg_namespace WHERE nspname = c.dbname), 0)::integer AS dbid,
+       a.usename::text AS loginame, coalesce(c.hostname, host(a.client_addr)) AS hostname,
+       coalesce(c.program_name, a.application_name) AS program_name, coalesce(a.state, '') AS status,
+       a.backend_start::timestamp AS login_time, coalesce(a.query_start, a.backend_start)::timestamp AS last_batch,
+       a.wait_event AS lastwaittype, NULL::integer AS cpu, NULL::bigint AS physical_io, NULL::integer AS memusage,
+       a.pid AS sql_handle
+  FROM pg_stat_activity a LEFT JOIN master.client_info c ON c.pid = a.pid
+ WHERE a.backend_type = 'client backend';
+CREATE OR REPLACE VIEW master.syslockinfo AS
+SELECT l.pid AS req_spid, l.locktype AS rsc_type, l.relation::integer AS rsc_objid, l.mode AS req_mode, l.granted::integer AS req_status
+  FROM pg_locks l WHERE l.pid IS NOT NULL;
+CREATE OR REPLACE FUNCTION dbo.fn_get_sql(integer)
+RETURNS TABLE (dbid integer, objectid integer, number integer, encrypted integer, text text) LANGUAGE sql STABLE AS
+    'SELECT 0, 0, 0, 0, query FROM pg_stat_activity WHERE pid = $1';
+
+-- master: the server's settings, version and attributes.
+CREATE OR REPLACE VIEW master.sysconfigures AS
+SELECT (row_number() OVER (ORDER BY s.name))::integer AS config, s.setting AS value, s.name AS comment,
+       CASE WHEN s.context IN ('user', 'superuser') THEN 1 ELSE 0 END AS status, s.boot_val AS suggested, s.unit
+  FROM pg_settings s;
+CREATE OR REPLACE FUNCTION master.sp_configure()
+RETURNS TABLE (name text, minimum text, maximum text, config_value text, run_value text) LANGUAGE sql STABLE AS
+    'SELECT s.name, s.min_val, s.max_val, s.reset_val, s.setting FROM pg_settings s ORDER BY s.name';
+CREATE OR REPLACE FUNCTION master.xp_msver()
+RETURNS TABLE ("Index" integer, "Name" text, "Internal_Value" integer, "Character_Value" text) LANGUAGE sql STABLE AS $$
+    SELECT * FROM (VALUES
+        (1, 'ProductName', NULL::integer, 'PostgreSQL'),
+        (2, 'ProductVersion', current_setting('server_version_num')::integer, current_setting('server_version')),
+        (3, 'Language', NULL, current_setting('lc_messages')),
+        (4, 'Platform', NULL, version()),
+        (5, 'ServerEncoding', NULL, current_setting('server_encoding')),
+        (6, 'MaxConnections', current_setting('max_connections')::integer, current_setting('max_connections')),
+        (7, 'SharedBuffers', NULL, current_setting('shared_buffers'))) AS v$$;
+CREATE OR REPLACE FUNCTION master.sp_server_info()
+RETURNS TABLE (attribute_id integer, attribute_name text, attribute_value text) LANGUAGE sql STABLE AS
+    'SELECT * FROM master.spt_server_info ORDER BY 1';
+
+-- master: each database's files, in 8 KB pages: its relations (file 1) and the shared log (file 2).
+CREATE OR REPLACE VIEW master.sysaltfiles AS
+SELECT d.dbid, 1 AS fileid, (d.name::text || '_data') AS name,
+       (coalesce((SELECT sum(pg_total_relation_size(c.oid)) FROM pg_class c
+                   WHERE c.relnamespace = d.dbid::oid AND c.relkind IN ('r', 'p', 'm')), 0) / 8192)::integer AS size
+  FROM master.sysdatabases d
+UNION ALL
+SELECT d.dbid, 2, (d.name::text || '_log'), ((SELECT sum(size) FROM pg_ls_waldir()) / 8192)::integer
+  FROM master.sysdatabases d;
+
+-- I/O of each database's tables: blocks read from disk and rows written.
+CREATE OR REPLACE FUNCTION dbo.fn_virtualfilestats(integer, integer)
+RETURNS TABLE (dbid integer, fileid integer, numberreads bigint, numberwrites bigint, bytesread bigint, byteswritten bigint)
+LANGUAGE sql STABLE AS $$
+    SELECT n.oid::integer, 1,
+           coalesce(sum(io.heap_blks_read + coalesce(io.idx_blks_read, 0) + coalesce(io.toast_blks_read, 0)), 0)::bigint,
+           coalesce(sum(st.n_tup_ins + st.n_tup_upd + st.n_tup_del), 0)::bigint,
+           coalesce(sum(io.heap_blks_read + coalesce(io.idx_blks_read, 0) + coalesce(io.toast_blks_read, 0)), 0)::bigint * 8192,
+           NULL::bigint
+      FROM pg_namespace n
+      JOIN master.sysdatabases d ON d.dbid = n.oid::integer
+      LEFT JOIN pg_statio_all_tables io ON io.schemaname = n.nspname
+      LEFT JOIN pg_stat_all_tables st ON st.relid = io.relid
+     WHERE $1 IN (-1, n.oid::integer) AND $2 IN (-1, 1)
+     GROUP BY n.oid$$;
+
+-- The buffer cache: one entry per relation with pages in it.
+CREATE EXTENSION IF NOT EXISTS pg_buffercache SCHEMA dbo;
+CREATE OR REPLACE VIEW master.syscacheobjects AS
+SELECT 'Data Pages'::text AS cacheobjtype, CASE c.relkind WHEN 'i' THEN 'Index' ELSE 'Table' END AS objtype,
+       c.oid::integer AS objid, c.relnamespace::integer AS dbid, sum(b.usagecount)::integer AS usecounts,
+       count(*)::integer AS pagesused, c.relname::text AS sql
+  FROM dbo.pg_buffercache b JOIN pg_class c ON c.relfilenode = b.relfilenode
+  JOIN master.sysdatabases d ON d.dbid = c.relnamespace::integer
+ WHERE b.reldatabase = (SELECT oid FROM pg_database WHERE datname = current_database())
+ GROUP BY c.oid, c.relkind, c.relnamespace, c.relname;
+
+CREATE OR REPLACE FUNCTION dbo.databasepropertyex(text, text) RETURNS text LANGUAGE sql STABLE AS $$
+    SELECT CASE lower($2) WHEN 'status' THEN 'ONLINE'
+        WHEN 'recovery' THEN CASE WHEN current_setting('archive_mode') = 'off' THEN 'SIMPLE' ELSE 'FULL' END
+        WHEN 'updateability' THEN CASE WHEN current_setting('default_transaction_read_only') = 'on' THEN 'READ_ONLY' ELSE 'READ_WRITE' END
+        WHEN 'useraccess' THEN 'MULTI_USER'
+        WHEN 'collation' THEN (SELECT datcollate::text FROM pg_database WHERE datname = current_database()) END
+     WHERE EXISTS (SELECT 1 FROM master.sysdatabases WHERE name = $1::dbo.citext)$$;
+
+-- msdb: jobs, their schedules and history, and backups, as plain tables.
+CREATE TABLE IF NOT EXISTS msdb.sysjobs (job_id serial PRIMARY KEY, name text NOT NULL, enabled integer NOT NULL DEFAULT 1,
+    description text, date_created timestamp NOT NULL DEFAULT localtimestamp);
+CREATE TABLE IF NOT EXISTS msdb.sysjobschedules (schedule_id serial PRIMARY KEY, job_id integer REFERENCES msdb.sysjobs,
+    name text, enabled integer NOT NULL DEFAULT 1, freq_type integer, next_run_date integer, next_run_time integer);
+CREATE TABLE IF NOT EXISTS msdb.sysjobhistory (instance_id serial PRIMARY KEY, job_id integer REFERENCES msdb.sysjobs,
+    step_id integer, step_name text, run_status integer, run_date integer, run_time integer, run_duration integer, message text);
+CREATE TABLE IF NOT EXISTS msdb.backupset (backup_set_id serial PRIMARY KEY, database_name text, type char(1),
+    backup_start_date timestamp, backup_finish_date timestamp, backup_size numeric, user_name text);
 
 GRANT USAGE ON SCHEMA dbo, master, msdb TO PUBLIC;
 GRANT SELECT ON ALL TABLES IN SCHEMA dbo, master, msdb TO PUBLIC;

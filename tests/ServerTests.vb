@@ -80,7 +80,7 @@ End Class
 
 Public Class RegisterServerTests
 
-    Private Function Register(ByVal f As registersql, ByVal login As String, ByVal password As String, ByVal windows As Boolean, ByVal ParamArray answers() As DialogResult) As List(Of String)
+    Private Function Register(ByVal f As registersql, ByVal login As String, ByVal password As String, ByVal windows As Boolean, ByVal ParamArray answers() As Object) As List(Of String)
         Using d As New Dialogs(answers)
             f.chkWinAuth.Checked = windows
             f.txtServer.Text = StandIn.Server

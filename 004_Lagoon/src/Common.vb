@@ -1619,16 +1619,6 @@ Module Common
                 End If
             Next
 
-            If Not ctrl Is Nothing Then
-                ctrl.Dispose()
-                ctrl = Nothing
-            End If
-
-            If Not aControl Is Nothing Then
-                aControl.Dispose()
-                aControl = Nothing
-            End If
-
             Return False
 
         Catch ex As Exception

@@ -132,7 +132,9 @@ Friend Class TdsConnection
     ''' </summary>
     Private Function Login(ByVal msg() As Byte) As Boolean
         packetSize = Math.Max(512, Math.Min(32767, BitConverter.ToInt32(msg, 8)))
+        Dim host As String = LoginString(msg, 36)
         Dim user As String = LoginString(msg, 40)
+        Dim program As String = LoginString(msg, 48)
         Dim database As String = LoginString(msg, 68)
         Dim windows As Boolean = BitConverter.ToUInt16(msg, 80) > 0
         Dim w As New TokenWriter
@@ -153,6 +155,13 @@ Friend Class TdsConnection
         Try
             pg = New NpgsqlConnection(csb.ConnectionString)
             pg.Open()
+            Using cmd As New NpgsqlCommand("INSERT INTO master.client_info VALUES (pg_backend_pid(), @db, @host, @program) " &
+                                           "ON CONFLICT (pid) DO UPDATE SET dbname = @db, hostname = @host, program_name = @program", pg)
+                cmd.Parameters.AddWithValue("db", If(database.Length = 0, "master", database))
+                cmd.Parameters.AddWithValue("host", host)
+                cmd.Parameters.AddWithValue("program", program)
+                cmd.ExecuteNonQuery()
+            End Using
             If windows Then
                 Using cmd As New NpgsqlCommand("SELECT set_config('role', @role, false)", pg)
                     cmd.Parameters.AddWithValue("role", WindowsRole)

@@ -31,6 +31,7 @@ Friend Module Translator
         s = Regex.Replace(s, "\bSET\s+NOCOUNT\s+(ON|OFF)\b", "", Opt)
         s = Regex.Replace(s, "\[([^\]]*)\]", """$1""")
         s = Regex.Replace(s, "\b(\w+)\.(?:dbo)?\.(\w+)", "$1.$2", Opt)
+        s = Regex.Replace(s, "::(\w+)\s*\(", "$1(")
         s = Regex.Replace(s, "\b(DATEADD|DATEDIFF|DATEPART)\s*\(\s*(\w+)\s*,", "$1('$2',", Opt)
         Return s
     End Function
