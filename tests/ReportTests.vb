@@ -88,7 +88,7 @@ Public Class ReportTests
     End Sub
 
     <Fact>
-    Public Sub FollowsAnotherConnectionsStatementsLiveAndPauses()
+    Public Sub FollowsAnotherConnectionsStatementsLivePausesAndTurnsBlack()
         Dim g As frmGridChild = Open("InputBuffer Snapshot")
         Dim marker As String = "marker-" & Guid.NewGuid().ToString("N")
         Using other As New SqlConnection("Data Source=127.0.0.1;User ID=sa;Password=" & StandIn.SaPassword & ";Pooling=false")
@@ -103,6 +103,8 @@ Public Class ReportTests
             Assert.Equal("Incoming SQL Statements (Paused!)", CType(UI.Member(g, "DataGrid1"), DataGrid).CaptionText)
             UI.Raise(g, "btn_Click", UI.Member(g, "btn"), EventArgs.Empty)
             Assert.True(g.Timer1.Enabled)
+            CType(UI.Member(g, "chkBlackMode"), CheckBox).Checked = True
+            Assert.Equal(Color.Black, CType(UI.Member(g, "DataGrid1"), DataGrid).BackgroundColor)
         End Using
         main.Close()
     End Sub
