@@ -15,8 +15,6 @@ fi
 bash stubs/standin.sh
 set -a
 . stubs/standin.env
-KRB5_CONFIG="$PWD/stubs/krb5.conf"
-KRB5CCNAME="FILE:$STANDIN_STATE/krb5cc"
 set +a
 dotnet build Backend.slnx -nologo -v q -clp:ErrorsOnly
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)

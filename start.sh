@@ -9,8 +9,6 @@ done
 bash stubs/standin.sh
 set -a
 . stubs/standin.env
-KRB5_CONFIG="$PWD/stubs/krb5.conf"
-KRB5CCNAME="FILE:$STANDIN_STATE/krb5cc"
 set +a
 dotnet build 004_Lagoon/src/Lagoon.vbproj -nologo -v q -clp:ErrorsOnly
 cd 004_Lagoon/src/bin/Debug/net48

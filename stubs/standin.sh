@@ -5,9 +5,6 @@ set -eu
 stubs=$(cd "$(dirname "$0")" && pwd)
 set -a
 . "$stubs/standin.env"
-KRB5_CONFIG="$stubs/krb5.conf"
-KRB5_KDC_PROFILE="$stubs/kdc.conf"
-KRB5CCNAME="FILE:$STANDIN_STATE/krb5cc"
 STANDIN_PG="Host=127.0.0.1;Port=$STANDIN_PG_PORT;Database=sqlserver"
 set +a
 state=$STANDIN_STATE
