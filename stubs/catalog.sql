@@ -117,17 +117,19 @@ END $$;
 -- sysindexes: indid 0 is the table itself (rows and pages of the table with its indexes),
 -- 2 and up its indexes. Sizes in 8 KB pages.
 CREATE OR REPLACE VIEW dbo.sysindexes AS
-SELECT c.oid::integer AS id, 0 AS indid, c.relname::dbo.citext AS name, dbo.row_count(c.oid) AS rows,
-       (pg_total_relation_size(c.oid) / 8192)::integer AS reserved, (pg_total_relation_size(c.oid) / 8192)::integer AS used,
-       (pg_relation_size(c.oid) / 8192)::integer AS dpages
-  FROM pg_class c JOIN pg_namespace n ON n.oid = c.relnamespace
- WHERE n.nspname = current_schema() AND c.relkind IN ('r', 'p')
+WITH t AS (
+    SELECT c.oid, c.relname, dbo.row_count(c.oid) AS rows
+      FROM pg_class c JOIN pg_namespace n ON n.oid = c.relnamespace
+     WHERE n.nspname = current_schema() AND c.relkind IN ('r', 'p'))
+SELECT t.oid::integer AS id, 0 AS indid, t.relname::dbo.citext AS name, t.rows,
+       (pg_total_relation_size(t.oid) / 8192)::integer AS reserved, (pg_total_relation_size(t.oid) / 8192)::integer AS used,
+       (pg_relation_size(t.oid) / 8192)::integer AS dpages
+  FROM t
 UNION ALL
 SELECT x.indrelid::integer, (1 + row_number() OVER (PARTITION BY x.indrelid ORDER BY x.indexrelid))::integer,
-       i.relname::dbo.citext, dbo.row_count(x.indrelid),
+       i.relname::dbo.citext, t.rows,
        (pg_relation_size(i.oid) / 8192)::integer, (pg_relation_size(i.oid) / 8192)::integer, (pg_relation_size(i.oid) / 8192)::integer
-  FROM pg_index x JOIN pg_class i ON i.oid = x.indexrelid JOIN pg_namespace n ON n.oid = i.relnamespace
- WHERE n.nspname = current_schema();
+  FROM pg_index x JOIN pg_class i ON i.oid = x.indexrelid JOIN t ON t.oid = x.indrelid;
 
 CREATE OR REPLACE VIEW dbo.sysforeignkeys AS
 SELECT k.oid::integer AS constid, k.conrelid::integer AS fkeyid, k.confrelid::integer AS rkeyid,
