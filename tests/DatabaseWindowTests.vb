@@ -4,10 +4,11 @@ Imports Lagoon
 Public Class DatabaseWindowTests
     Private ReadOnly main As frmMain
     Private ReadOnly w As frmDBbreakdown
+    Private ReadOnly dbs As TreeNode
 
     Public Sub New()
         Dim server As TreeNode = StandIn.MainWindow(main)
-        Dim dbs As TreeNode = server.Nodes(0)
+        dbs = server.Nodes(0)
         main.XTree.SelectedNode = dbs
         main.XTree.SelectedNode = dbs.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = StandIn.Db)
         w = main.MdiChildren.OfType(Of frmDBbreakdown).Single()
@@ -20,6 +21,12 @@ Public Class DatabaseWindowTests
     Private Shared Function Rows(ByVal dg As DataGrid) As DataRow()
         Return CType(dg.DataSource, DataSet).Tables(dg.DataMember).Rows.Cast(Of DataRow).ToArray()
     End Function
+
+    ''' <summary>Opens master's database window too, whose queries run in master.</summary>
+    Private Sub OpenMaster()
+        main.XTree.SelectedNode = dbs.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "master")
+        Assert.Equal(2, main.MdiChildren.OfType(Of frmDBbreakdown).Count())
+    End Sub
 
     Private Sub ShowTab(ByVal tab As TabPage)
         w.TabControl1.SelectedTab = tab
@@ -128,6 +135,7 @@ Public Class DatabaseWindowTests
             w.btnGenerateRpt.PerformClick()
             Assert.Equal({"No Items Checked!"}, d.Texts.ToArray())
         End Using
+        OpenMaster()
         Dim folder As String = GenerateBiographies()
         Dim toc As String = File.ReadAllText(folder & "/_Table_Of_Contents.htm")
         For Each page As String In {"customers", "orders", "big_orders", "add_customer", "order_count"}
@@ -141,13 +149,17 @@ Public Class DatabaseWindowTests
 
     <Fact>
     Public Sub SavesAGridToHtmlWithItsLogo()
+        ShowTab(w.Tab_AllObjects)
+        OpenMaster()
         Using d As New Dialogs(DialogResult.Yes, DialogResult.No)
-            UI.Raise(w, "DataGrid1_MouseDown", w.DataGrid1, New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
+            UI.Raise(w, "DataGrid6_MouseDown", w.DataGrid6, New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
             Assert.Equal({"Save Contents to HTML?", "Do you want to view the file now?"}, d.Texts.ToArray())
         End Using
         Dim page As String = File.ReadAllText(Common.sAppPAth & Common.tempfolderpath & "/" & StandIn.Db & ".htm")
         Assert.Contains("<img src='DOGeneratorLogo.jpg'", page)
-        Assert.Contains(">Tables<", page)
+        Assert.Contains("<title>" & StandIn.Server & " - " & StandIn.Db & "- All Database Objects</title>", page)
+        Assert.Contains(">orders_audit<", page)
+        Assert.Matches("[01]\d\\[0-3]\d\\20\d\d ", page)
         Assert.True(File.Exists(Common.sAppPAth & Common.tempfolderpath & "/DOGeneratorLogo.jpg"))
         main.Close()
     End Sub

@@ -105,6 +105,7 @@ Public Class ReportTests
             Assert.True(g.Timer1.Enabled)
             CType(UI.Member(g, "chkBlackMode"), CheckBox).Checked = True
             Assert.Equal(Color.Black, CType(UI.Member(g, "DataGrid1"), DataGrid).BackgroundColor)
+            Assert.Equal(Color.Black, CType(UI.Member(g, "DataGrid1"), DataGrid).BackColor)
         End Using
         main.Close()
     End Sub
@@ -114,7 +115,7 @@ Public Class ReportTests
         Dim marker As String = "marker-" & Guid.NewGuid().ToString("N")
         Using other As New SqlConnection("Data Source=127.0.0.1;User ID=sa;Password=" & StandIn.SaPassword & ";Pooling=false")
             other.Open()
-            Call New SqlCommand("SELECT '" & marker & "' AS probe", other).ExecuteScalar()
+            Call New SqlCommand("SELECT '" & marker & "'" & vbLf & "AS probe", other).ExecuteScalar()
             ' The report is then opened in the browser; a machine without one answers with a message.
             Using d As New Dialogs()
                 main.XTree.SelectedNode = server.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "Connection Statistics")
@@ -123,7 +124,7 @@ Public Class ReportTests
         Assert.Contains(marker, File.ReadAllText(Common.sAppPAth & Common.ds3FilePath))
         Dim report As String = File.ReadAllText(Common.sAppPAth & Common.cnnstatspath)
         Assert.Contains("User Connection Statistics", report)
-        Assert.Contains(marker, report)
+        Assert.Matches(marker & "[^<]*AS probe", report)
         Assert.Contains("<img src='ReportGeneratorLogo.jpg'", report)
         main.Close()
     End Sub

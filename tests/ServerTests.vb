@@ -131,7 +131,13 @@ Public Class RegisterServerTests
             reg.btnRemove.PerformClick()
         End Using
         Assert.Empty(reg.ListBox1.Items)
-        reg.Close()
+        Using d As New Dialogs(DialogResult.Yes)
+            reg.btnClose.PerformClick()
+        End Using
+        Dim main As New frmMain
+        main.Show()
+        Assert.Empty(main.XTree.Nodes(0).Nodes)
+        main.Close()
     End Sub
 
     <Fact>

@@ -135,7 +135,7 @@ Public Class spidmon
             Threading.Thread.CurrentThread.Priority = ThreadPriority.Lowest
             Threading.Thread.CurrentThread.CurrentCulture.NumberFormat.NumberDecimalDigits = 2
             Threading.Thread.CurrentThread.CurrentCulture.NumberFormat.NumberDecimalSeparator = "."
-            Threading.Thread.CurrentThread.CurrentCulture.DateTimeFormat.ShortDatePattern = "MM\dd\yyyy"
+            Threading.Thread.CurrentThread.CurrentCulture.DateTimeFormat.ShortDatePattern = "MM/dd/yyyy"
             Threading.Thread.CurrentThread.CurrentCulture.DateTimeFormat.DateSeparator = "\"
             Threading.Thread.CurrentThread.CurrentUICulture = Threading.Thread.CurrentThread.CurrentCulture
 

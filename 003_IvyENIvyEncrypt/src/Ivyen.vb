@@ -28,7 +28,7 @@ Public Class IvyEn
         End Get
         Set(ByVal Value As String)
             mPathToKeyFile = Value
-            mUseKeyFile = Value.Length > 0
+            mUseKeyFile = Len(Value) > 0
         End Set
     End Property
 

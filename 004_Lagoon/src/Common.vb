@@ -422,7 +422,8 @@ Module Common
                     sb_cnt = New StringBuilder()
                     ArrBioData.Add(sb_cnt)
                     For x = 0 To ds.Tables(dsname).Columns.Count - 1
-                        sb_cnt.Append(ds.Tables(dsname).Rows(i).Item(x).ToString)
+                        ' A line break inside a value is written as a space: one line is one row.
+                        sb_cnt.Append(ds.Tables(dsname).Rows(i).Item(x).ToString.Replace(vbCrLf, " ").Replace(vbCr, " ").Replace(vbLf, " "))
                         If x <> ds.Tables(dsname).Columns.Count - 1 Then
                             sb_cnt.Append(String.Concat(Chr(34), Delimiter.ToString, Chr(34)))
                         Else

@@ -15,7 +15,7 @@ Public Class frmAbout
         ' it closes.
         Threading.Thread.CurrentThread.CurrentCulture.NumberFormat.NumberDecimalDigits = 2
         Threading.Thread.CurrentThread.CurrentCulture.NumberFormat.NumberDecimalSeparator = "."
-        Threading.Thread.CurrentThread.CurrentCulture.DateTimeFormat.ShortDatePattern = "MM\dd\yyyy"
+        Threading.Thread.CurrentThread.CurrentCulture.DateTimeFormat.ShortDatePattern = "MM/dd/yyyy"
         Threading.Thread.CurrentThread.CurrentCulture.DateTimeFormat.DateSeparator = "\"
         Threading.Thread.CurrentThread.CurrentUICulture = Threading.Thread.CurrentThread.CurrentCulture
 

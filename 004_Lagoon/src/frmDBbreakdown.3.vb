@@ -206,7 +206,7 @@ Partial Public Class frmDBbreakdown
                     ' two owners, both rows come back.
                     sSQL_text = "set nocount on select xtype from dbo.sysobjects where name = '" & xs.ToString.Replace("'", "''") & "'"
 
-                    ds = Lagoon.QueryString("xtype", sSQL_text, sDBx, 30)
+                    ds = Lagoon.QueryString("xtype", sSQL_text, dbname, 30)
 
                     ' When several rows come back, the last row's xtype wins. objType is not reset
                     ' for each item, so when no row comes back the previous item's type is reused.

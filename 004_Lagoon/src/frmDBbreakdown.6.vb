@@ -192,7 +192,7 @@ Partial Public Class frmDBbreakdown
                     ' unchanged goes to the same file name.
                     SaveDataGridToHTML.SaveDataGridContentsToHTML(dg, _
                               CStr(sQName & ".htm"), _
-                              CStr(sSRX & " - " & sDBx & message.ToString), "dataobject")
+                              CStr(sSRX & " - " & dbname & message.ToString), "dataobject")
                 End With
             End If
         Catch ex As Exception

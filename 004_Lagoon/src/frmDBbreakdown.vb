@@ -68,7 +68,7 @@ Partial Public Class frmDBbreakdown
             ' read-only. A cached culture from CultureInfo.GetCultureInfo would throw here.
             System.Threading.Thread.CurrentThread.CurrentCulture.NumberFormat.NumberDecimalDigits = 2
             System.Threading.Thread.CurrentThread.CurrentCulture.NumberFormat.NumberDecimalSeparator = "."
-            System.Threading.Thread.CurrentThread.CurrentCulture.DateTimeFormat.ShortDatePattern = "MM\dd\yyyy"
+            System.Threading.Thread.CurrentThread.CurrentCulture.DateTimeFormat.ShortDatePattern = "MM/dd/yyyy"
             System.Threading.Thread.CurrentThread.CurrentCulture.DateTimeFormat.DateSeparator = "\"
             ' UI culture and culture point to the same object, so the edited formats apply to
             ' both.

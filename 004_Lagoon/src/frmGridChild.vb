@@ -434,6 +434,14 @@ Public Class frmGridChild
                 dgts.RowHeadersVisible = False
 
             End If
+            ' Mono's DataGrid draws the rows with the grid's own colours, so the grid takes the
+            ' style's colours as well.
+            Me.DataGrid1.HeaderBackColor = dgts.HeaderBackColor
+            Me.DataGrid1.AlternatingBackColor = dgts.AlternatingBackColor
+            Me.DataGrid1.HeaderForeColor = dgts.HeaderForeColor
+            Me.DataGrid1.GridLineColor = dgts.GridLineColor
+            Me.DataGrid1.ForeColor = dgts.ForeColor
+            Me.DataGrid1.BackColor = dgts.BackColor
 
             DataGrid1.TableStyles.Add(dgts)
 

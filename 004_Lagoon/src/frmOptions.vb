@@ -20,7 +20,7 @@ Public Class frmOptions
         Thread.CurrentThread.Priority = ThreadPriority.Lowest
         Thread.CurrentThread.CurrentCulture.NumberFormat.NumberDecimalDigits = 2
         Thread.CurrentThread.CurrentCulture.NumberFormat.NumberDecimalSeparator = "."
-        Thread.CurrentThread.CurrentCulture.DateTimeFormat.ShortDatePattern = "MM\dd\yyyy"
+        Thread.CurrentThread.CurrentCulture.DateTimeFormat.ShortDatePattern = "MM/dd/yyyy"
         Thread.CurrentThread.CurrentCulture.DateTimeFormat.DateSeparator = "\"
         Thread.CurrentThread.CurrentUICulture = Thread.CurrentThread.CurrentCulture
 

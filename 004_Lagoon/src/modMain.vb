@@ -114,7 +114,7 @@ Friend Module SaveDataGridToHTML
             ClearStringBuilder()
 
             ' These settings stay on the current thread's culture after the report is built.
-            System.Threading.Thread.CurrentThread.CurrentCulture.DateTimeFormat.ShortDatePattern = "MM\dd\yyyy"
+            System.Threading.Thread.CurrentThread.CurrentCulture.DateTimeFormat.ShortDatePattern = "MM/dd/yyyy"
             System.Threading.Thread.CurrentThread.CurrentCulture.DateTimeFormat.DateSeparator = "\"
 
             sBuilder.Append("<!DOCTYPE HTML PUBLIC -//W3C//DTD HTML 4.01 Transitional//EN > ")

@@ -15,7 +15,7 @@ Public Class registersql
         Threading.Thread.CurrentThread.Priority = Threading.ThreadPriority.Lowest
         Threading.Thread.CurrentThread.CurrentCulture.NumberFormat.NumberDecimalDigits = 2
         Threading.Thread.CurrentThread.CurrentCulture.NumberFormat.NumberDecimalSeparator = "."
-        Threading.Thread.CurrentThread.CurrentCulture.DateTimeFormat.ShortDatePattern = "MM\dd\yyyy"
+        Threading.Thread.CurrentThread.CurrentCulture.DateTimeFormat.ShortDatePattern = "MM/dd/yyyy"
         Threading.Thread.CurrentThread.CurrentCulture.DateTimeFormat.DateSeparator = "\"
         ' The UI culture is set to the same culture object.
         Threading.Thread.CurrentThread.CurrentUICulture = Threading.Thread.CurrentThread.CurrentCulture
@@ -185,11 +185,11 @@ Public Class registersql
         Try
             Dim srstring As FileStream
             Dim swstring As StreamWriter
-            ' With an empty list nothing is written and the existing list file stays as it is.
+            ' With an empty list the old list file goes and no new one is written.
+            If File.Exists(CStr(sAppPAth & odregfilepath.ToString)) = True Then
+                FileSystem.Kill(CStr(sAppPAth & odregfilepath))
+            End If
             If ListBox1.Items.Count > 0 Then
-                If File.Exists(CStr(sAppPAth & odregfilepath.ToString)) = True Then
-                    FileSystem.Kill(CStr(sAppPAth & odregfilepath))
-                End If
                 srstring = New FileStream(CStr(sAppPAth & odregfilepath), FileMode.Create)
                 swstring = New StreamWriter(srstring)
                 For i = 0 To ListBox1.Items.Count - 1
