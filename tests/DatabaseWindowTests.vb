@@ -10,7 +10,9 @@ Public Class DatabaseWindowTests
         Dim server As TreeNode = StandIn.MainWindow(main)
         dbs = server.Nodes(0)
         main.XTree.SelectedNode = dbs
+        Application.DoEvents()
         main.XTree.SelectedNode = dbs.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = StandIn.Db)
+        Application.DoEvents()
         w = main.MdiChildren.OfType(Of frmDBbreakdown).Single()
     End Sub
 
@@ -25,6 +27,7 @@ Public Class DatabaseWindowTests
     ''' <summary>Opens master's database window too, whose queries run in master.</summary>
     Private Sub OpenMaster()
         main.XTree.SelectedNode = dbs.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "master")
+        Application.DoEvents()
         Assert.Equal(2, main.MdiChildren.OfType(Of frmDBbreakdown).Count())
     End Sub
 
@@ -99,7 +102,7 @@ Public Class DatabaseWindowTests
         For i As Integer = 0 To w.chkBoxRpt.Items.Count - 1
             w.chkBoxRpt.SetItemChecked(i, True)
         Next
-        ' The contents page is then opened in the browser; a machine without one answers with a message.
+        ' The contents page is then opened with Process.Start, which Mono answers with a message.
         Using d As New Dialogs()
             w.btnGenerateRpt.PerformClick()
         End Using

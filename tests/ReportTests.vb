@@ -116,9 +116,10 @@ Public Class ReportTests
         Using other As New SqlConnection("Data Source=127.0.0.1;User ID=sa;Password=" & StandIn.SaPassword & ";Pooling=false")
             other.Open()
             Call New SqlCommand("SELECT '" & marker & "'" & vbLf & "AS probe", other).ExecuteScalar()
-            ' The report is then opened in the browser; a machine without one answers with a message.
+            ' The report is then opened with Process.Start, which Mono answers with a message.
             Using d As New Dialogs()
                 main.XTree.SelectedNode = server.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "Connection Statistics")
+                Application.DoEvents()
             End Using
         End Using
         Assert.Contains(marker, File.ReadAllText(Common.sAppPAth & Common.ds3FilePath))
