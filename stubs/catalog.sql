@@ -23,7 +23,8 @@ CREATE EVENT TRIGGER record_created ON ddl_command_end EXECUTE FUNCTION dbo.reco
 INSERT INTO dbo.object_created (classid, objid)
 SELECT 'pg_namespace'::regclass, oid FROM pg_namespace WHERE nspname IN ('master', 'msdb') ON CONFLICT DO NOTHING;
 
--- Functions and operators of T-SQL.
+-- Types, functions and operators of T-SQL.
+DO $$BEGIN CREATE DOMAIN dbo.datetime AS timestamp; EXCEPTION WHEN duplicate_object THEN NULL; END$$;
 CREATE OR REPLACE FUNCTION dbo.textplus(text, text) RETURNS text LANGUAGE sql IMMUTABLE AS 'SELECT $1 || $2';
 DROP OPERATOR IF EXISTS dbo.+ (text, text);
 CREATE OPERATOR dbo.+ (LEFTARG = text, RIGHTARG = text, FUNCTION = dbo.textplus);

@@ -27,15 +27,15 @@ Public Class ReportTests
 
     <Fact>
     Public Sub ListsObjectsAddedInTheLastNHours()
-        StandIn.Psql("DROP TABLE IF EXISTS master.report_new, master.report_old; CREATE TABLE master.report_new (id int); " & _
-                     "CREATE TABLE master.report_old (id int); UPDATE dbo.object_created SET crdate = localtimestamp - interval '3 hours' " & _
-                     "WHERE objid = 'master.report_old'::regclass;")
+        StandIn.Psql("SET search_path TO " & StandIn.Db & "; DROP TABLE IF EXISTS report_new, report_old; CREATE TABLE report_new (id int); " & _
+                     "CREATE TABLE report_old (id int); UPDATE dbo.object_created SET crdate = localtimestamp - interval '3 hours' " & _
+                     "WHERE objid = 'report_old'::regclass;")
         Dim g As frmGridChild
         Using d As New Dialogs("2")
             g = Open("Objects Added in the Last N'Hours")
             Assert.Equal({"Objects added in the last how many hours?"}, d.Texts.ToArray())
         End Using
-        Assert.Contains("report_new", Column(g, "Object"))
+        Assert.Contains(StandIn.Db & ":report_new", Rows(g).Select(Function(r) r("Database").ToString() & ":" & r("Object").ToString()))
         Assert.DoesNotContain("report_old", Column(g, "Object"))
         g.Close()
         Using d As New Dialogs("0")

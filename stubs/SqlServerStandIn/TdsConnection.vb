@@ -3,6 +3,7 @@
 Imports System.IO
 Imports System.Net.Sockets
 Imports System.Text
+Imports System.Text.RegularExpressions
 Imports Npgsql
 
 Friend Class TdsConnection
@@ -17,6 +18,7 @@ Friend Class TdsConnection
     Private ReadOnly client As TcpClient
     Private ReadOnly net As NetworkStream
     Private pg As NpgsqlConnection
+    Private database As String
     Private packetSize As Integer = 4096
 
     Friend Sub New(ByVal client As TcpClient)
@@ -135,7 +137,7 @@ Friend Class TdsConnection
         Dim host As String = LoginString(msg, 36)
         Dim user As String = LoginString(msg, 40)
         Dim program As String = LoginString(msg, 48)
-        Dim database As String = LoginString(msg, 68)
+        database = LoginString(msg, 68)
         Dim windows As Boolean = BitConverter.ToUInt16(msg, 80) > 0
         Dim w As New TokenWriter
         Dim csb As New NpgsqlConnectionStringBuilder(PgConnection)
@@ -187,10 +189,7 @@ Friend Class TdsConnection
             End If
             database = CStr(found)
         End Using
-        Using cmd As New NpgsqlCommand("SELECT set_config('search_path', quote_ident(@db) || ', dbo', false)", pg)
-            cmd.Parameters.AddWithValue("db", database)
-            cmd.ExecuteNonQuery()
-        End Using
+        UseDatabase(database)
         w.EnvChange(1, database, "master")
         w.EnvChangeCollation(Collation)
         w.EnvChange(4, CStr(packetSize), "4096")
@@ -200,32 +199,27 @@ Friend Class TdsConnection
         Return True
     End Function
 
-    ''' <summary>Runs a batch and returns every result set, or the error, as TDS tokens.</summary>
+    ''' <summary>Makes a database (a schema) the current one: first on the search path, before dbo.</summary>
+    Private Sub UseDatabase(ByVal name As String)
+        Using cmd As New NpgsqlCommand("SELECT set_config('search_path', quote_ident(@db) || ', dbo', false)", pg)
+            cmd.Parameters.AddWithValue("db", name)
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    ''' <summary>Runs a batch statement by statement and returns every result set, or the error that
+    ''' stops it, as TDS tokens.</summary>
     Private Function RunBatch(ByVal sql As String) As Byte()
         Dim w As New TokenWriter
-        Dim text As String = Translator.ToPostgres(sql)
-        If text.Trim().Length = 0 Then
-            w.Done(0, 0, 0)
-            Return w.ToArray()
-        End If
         Try
-            Using cmd As New NpgsqlCommand(text, pg)
-                Using reader As NpgsqlDataReader = cmd.ExecuteReader()
-                    Do
-                        If reader.FieldCount > 0 Then
-                            Dim kinds As Byte() = w.ColumnMetadata(reader, Collation)
-                            Dim rows As Long = 0
-                            Do While reader.Read()
-                                w.Row(reader, kinds)
-                                rows += 1
-                            Loop
-                            w.Done(DoneMore Or DoneCount, &HC1, rows)
-                        Else
-                            w.Done(DoneMore Or DoneCount, 0, Math.Max(0, reader.RecordsAffected))
-                        End If
-                    Loop While reader.NextResult()
-                End Using
-            End Using
+            For Each statement As String In Translator.Statements(sql)
+                Dim m As Match = Regex.Match(statement.Trim(), "^EXEC(?:UTE)?\s+sp_MSforeachdb\s+'((?:[^']|'')*)'$", RegexOptions.IgnoreCase)
+                If m.Success Then
+                    ForEachDatabase(w, m.Groups(1).Value.Replace("''", "'"))
+                Else
+                    Execute(w, Translator.ToPostgres(statement))
+                End If
+            Next
             w.Done(0, 0, 0)
         Catch ex As PostgresException
             w.ErrorToken(ErrorNumber(ex.SqlState), 16, ex.MessageText)
@@ -236,6 +230,52 @@ Friend Class TdsConnection
         End Try
         Return w.ToArray()
     End Function
+
+    ''' <summary>Runs one statement on PostgreSQL and writes its result sets.</summary>
+    Private Sub Execute(ByVal w As TokenWriter, ByVal text As String)
+        If text.Trim().Length = 0 Then Exit Sub
+        Using cmd As New NpgsqlCommand(text, pg)
+            Using reader As NpgsqlDataReader = cmd.ExecuteReader()
+                Do
+                    If reader.FieldCount > 0 Then
+                        Dim kinds As Byte() = w.ColumnMetadata(reader, Collation)
+                        Dim rows As Long = 0
+                        Do While reader.Read()
+                            w.Row(reader, kinds)
+                            rows += 1
+                        Loop
+                        w.Done(DoneMore Or DoneCount, &HC1, rows)
+                    Else
+                        w.Done(DoneMore Or DoneCount, 0, Math.Max(0, reader.RecordsAffected))
+                    End If
+                Loop While reader.NextResult()
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' sp_MSforeachdb: runs the command once for each database of master.sysdatabases with ? replaced
+    ''' by its name. Each run has that database current, so the name it qualifies, [?].dbo.sysobjects,
+    ''' is read as dbo.sysobjects, whose views show the current database.
+    ''' </summary>
+    Private Sub ForEachDatabase(ByVal w As TokenWriter, ByVal command As String)
+        Dim names As New List(Of String)
+        Using cmd As New NpgsqlCommand("SELECT name::text FROM master.sysdatabases ORDER BY name", pg)
+            Using reader As NpgsqlDataReader = cmd.ExecuteReader()
+                Do While reader.Read()
+                    names.Add(reader.GetString(0))
+                Loop
+            End Using
+        End Using
+        Try
+            For Each name As String In names
+                UseDatabase(name)
+                Execute(w, Translator.ToPostgres(command.Replace("[?].", "").Replace("?", name)))
+            Next
+        Finally
+            UseDatabase(database)
+        End Try
+    End Sub
 
     ''' <summary>The SQL Server error numbers that the program's handlers know, else 50000.</summary>
     Private Shared Function ErrorNumber(ByVal sqlState As String) As Integer

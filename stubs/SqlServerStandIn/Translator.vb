@@ -6,6 +6,17 @@ Imports System.Text.RegularExpressions
 Friend Module Translator
     Private Const Opt As RegexOptions = RegexOptions.IgnoreCase
 
+    ''' <summary>The statements of a batch: it is split at the semicolons outside string literals.</summary>
+    Friend Function Statements(ByVal sql As String) As List(Of String)
+        Dim list As New List(Of String) From {""}
+        For Each part As String In Regex.Split(sql, "('(?:[^']|'')*')")
+            Dim pieces() As String = If(part.StartsWith("'"), {part}, part.Split(";"c))
+            list(list.Count - 1) &= pieces(0)
+            list.AddRange(pieces.Skip(1))
+        Next
+        Return list
+    End Function
+
     Friend Function ToPostgres(ByVal sql As String) As String
         sql = Regex.Replace(sql, "\bAS\s+'([^']*)'", "AS ""$1""", Opt)
         ' Only the text outside string literals is rewritten.
@@ -30,6 +41,8 @@ Friend Module Translator
     Private Function Code(ByVal s As String) As String
         s = Regex.Replace(s, "\bSET\s+NOCOUNT\s+(ON|OFF)\b", "", Opt)
         s = Regex.Replace(s, "\[([^\]]*)\]", """$1""")
+        ' A # temporary table is a table of PostgreSQL's pg_temp schema, which is temporary too.
+        s = Regex.Replace(s, "(?<!\w)#(\w+)", "pg_temp.$1")
         s = Regex.Replace(s, "\b(\w+)\.(?:dbo)?\.(\w+)", "$1.$2", Opt)
         s = Regex.Replace(s, "::(\w+)\s*\(", "$1(")
         s = Regex.Replace(s, "\b(DATEADD|DATEDIFF|DATEPART)\s*\(\s*(\w+)\s*,", "$1('$2',", Opt)
