@@ -35,6 +35,8 @@ Public Class ReportTests
             g = Open("Objects Added in the Last N'Hours")
             Assert.Equal({"Objects added in the last how many hours?"}, d.Texts.ToArray())
         End Using
+        ' The other tests count the test database's tables.
+        StandIn.Psql("DROP TABLE " & StandIn.Db & ".report_new, " & StandIn.Db & ".report_old;")
         Assert.Contains(StandIn.Db & ":report_new", Rows(g).Select(Function(r) r("Database").ToString() & ":" & r("Object").ToString()))
         Assert.DoesNotContain("report_old", Column(g, "Object"))
         g.Close()
