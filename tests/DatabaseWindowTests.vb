@@ -84,13 +84,22 @@ Public Class DatabaseWindowTests
             w.btnRunRpt.PerformClick()
             Assert.Equal({"Please select a Login and Object!"}, d.Texts.ToArray())
         End Using
-        Assert.Null(w.dgPermissions.DataSource)
+        Assert.Empty(CType(w.dgPermissions.DataSource, DataSet).Tables)
         Assert.Contains(StandIn.Reader, w.cboLogins.Items.Cast(Of String))
         w.cboLogins.SelectedItem = StandIn.Reader
         w.cboObjects.SelectedItem = "User Tables"
         w.btnRunRpt.PerformClick()
         Dim grants = Rows(w.dgPermissions).Select(Function(r) r("Object").ToString() & ":" & r("Permission").ToString()).ToArray()
         Assert.Equal({"customers:SELECT", "orders:"}, grants)
+        main.Close()
+    End Sub
+
+    <Fact>
+    Public Sub LetsTheFocusLeaveThePermissionsGridBeforeGenerate()
+        ShowTab(w.Tab_Perm)
+        w.dgPermissions.Select()
+        w.cboLogins.Select()
+        Assert.Same(w.cboLogins, w.ActiveControl)
         main.Close()
     End Sub
 

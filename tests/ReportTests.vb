@@ -113,6 +113,15 @@ Public Class ReportTests
     End Sub
 
     <Fact>
+    Public Sub LetsTheFocusLeaveTheGridBeforeTheFirstRefresh()
+        Dim g As frmGridChild = Open("InputBuffer Snapshot")
+        CType(UI.Member(g, "DataGrid1"), DataGrid).Select()
+        CType(UI.Member(g, "btn"), Button).Select()
+        Assert.Same(UI.Member(g, "btn"), g.ActiveControl)
+        main.Close()
+    End Sub
+
+    <Fact>
     Public Sub WritesConnectionStatisticsToTheDataFileAndAReport()
         Dim marker As String = "marker-" & Guid.NewGuid().ToString("N")
         Using other As New SqlConnection("Data Source=127.0.0.1;User ID=sa;Password=" & StandIn.SaPassword & ";Pooling=false")

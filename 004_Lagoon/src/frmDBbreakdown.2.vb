@@ -155,6 +155,9 @@ Partial Public Class frmDBbreakdown
         Me.DataGrid6.CaptionFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.DataGrid6.CaptionForeColor = System.Drawing.Color.Black
         Me.DataGrid6.DataMember = ""
+        ' Each tab's grid shows an empty DataSet until the tab binds its own: Mono's DataGrid
+        ' throws when the focus leaves it with no data source.
+        Me.DataGrid6.DataSource = New DataSet
         Me.DataGrid6.FlatMode = True
         Me.DataGrid6.HeaderBackColor = System.Drawing.SystemColors.ControlDark
         Me.DataGrid6.HeaderFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -192,6 +195,7 @@ Partial Public Class frmDBbreakdown
         Me.DataGrid5.CaptionFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.DataGrid5.CaptionForeColor = System.Drawing.Color.Black
         Me.DataGrid5.DataMember = ""
+        Me.DataGrid5.DataSource = New DataSet
         Me.DataGrid5.FlatMode = True
         Me.DataGrid5.HeaderForeColor = System.Drawing.SystemColors.ControlText
         Me.DataGrid5.Location = New System.Drawing.Point(8, 8)
@@ -227,6 +231,7 @@ Partial Public Class frmDBbreakdown
         Me.DataGrid3.CaptionFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.DataGrid3.CaptionForeColor = System.Drawing.Color.Black
         Me.DataGrid3.DataMember = ""
+        Me.DataGrid3.DataSource = New DataSet
         Me.DataGrid3.FlatMode = True
         Me.DataGrid3.HeaderForeColor = System.Drawing.SystemColors.ControlText
         Me.DataGrid3.Location = New System.Drawing.Point(8, 8)
@@ -261,6 +266,7 @@ Partial Public Class frmDBbreakdown
         Me.dgIdxStats.CaptionFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.dgIdxStats.CaptionForeColor = System.Drawing.Color.Black
         Me.dgIdxStats.DataMember = ""
+        Me.dgIdxStats.DataSource = New DataSet
         Me.dgIdxStats.FlatMode = True
         Me.dgIdxStats.HeaderForeColor = System.Drawing.SystemColors.ControlText
         Me.dgIdxStats.Location = New System.Drawing.Point(8, 7)
@@ -299,6 +305,7 @@ Partial Public Class frmDBbreakdown
         Me.dgPermissions.CaptionFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.dgPermissions.CaptionForeColor = System.Drawing.Color.Black
         Me.dgPermissions.DataMember = ""
+        Me.dgPermissions.DataSource = New DataSet
         Me.dgPermissions.FlatMode = True
         Me.dgPermissions.HeaderBackColor = System.Drawing.Color.Gainsboro
         Me.dgPermissions.HeaderForeColor = System.Drawing.SystemColors.ControlText
@@ -396,6 +403,7 @@ Partial Public Class frmDBbreakdown
         Me.DataGrid4.CaptionFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.DataGrid4.CaptionForeColor = System.Drawing.Color.Black
         Me.DataGrid4.DataMember = ""
+        Me.DataGrid4.DataSource = New DataSet
         Me.DataGrid4.FlatMode = True
         Me.DataGrid4.HeaderForeColor = System.Drawing.SystemColors.ControlText
         Me.DataGrid4.Location = New System.Drawing.Point(8, 8)
@@ -431,6 +439,7 @@ Partial Public Class frmDBbreakdown
         Me.DataGrid2.CaptionFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.DataGrid2.CaptionForeColor = System.Drawing.Color.Black
         Me.DataGrid2.DataMember = ""
+        Me.DataGrid2.DataSource = New DataSet
         Me.DataGrid2.FlatMode = True
         Me.DataGrid2.HeaderForeColor = System.Drawing.SystemColors.ControlText
         Me.DataGrid2.Location = New System.Drawing.Point(8, 8)

@@ -138,8 +138,11 @@ Public Class frmGridChild
                 Call ResizeMe(1)
                 Me.Visible = True
                 ' The dataset must exist before the timer starts, because RunIB calls Clear on it.
+                ' The grid shows it, still empty, until the first refresh: Mono's DataGrid throws
+                ' when the focus leaves it with no data source.
                 IBdataSet = New DataSet
                 IBdataSet.Locale = New CultureInfo("", True)
+                DataGrid1.DataSource = IBdataSet
                 DataGrid1.CaptionText = "Incoming SQL Statements"
                 ' With a 3000 ms interval the first refresh comes 3 seconds after load, so
                 ' "Loading..." shows until then.
