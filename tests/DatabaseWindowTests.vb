@@ -162,7 +162,12 @@ Public Class DatabaseWindowTests
     <Fact>
     Public Sub SavesAGridToHtmlWithItsLogo()
         ShowTab(w.Tab_AllObjects)
+        ' The new window's tab grids are sized before the window holds them; that logs no error.
+        Dim log As String = Common.sAppPAth & Common.errlogpath
+        File.Delete(log)
+        w.WindowState = FormWindowState.Maximized
         OpenMaster()
+        Assert.DoesNotContain("ExtendLastColumn", If(File.Exists(log), File.ReadAllText(log), ""))
         Using d As New Dialogs(DialogResult.Yes, DialogResult.No)
             UI.Raise(w, "DataGrid6_MouseDown", w.DataGrid6, New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
             Assert.Equal({"Save Contents to HTML?", "Do you want to view the file now?"}, d.Texts.ToArray())

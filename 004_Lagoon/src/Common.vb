@@ -207,7 +207,8 @@ Module Common
         '*********************************************************************************
         On Error Resume Next
 
-        If Not dg.DataSource Is Nothing Then
+        ' A grid that no form holds yet has no BindingContext to count its rows with.
+        If Not dg.DataSource Is Nothing AndAlso Not dg.BindingContext Is Nothing Then
             modGrid.AutoSizeDataGridColumns(dg, style, 2)
 
             If extendlast = True Then ExtendLastColumn(dg, dg.TableStyles(style))
