@@ -60,7 +60,18 @@ Public Class IvyEnTests
         Assert.Equal("Hello, world", de.Text2Decrypt(secret))
         Dim wrong As New Ivy
         wrong.PasswordKey = "other key"
-        Assert.NotEqual("Hello, world", wrong.Text2Decrypt(secret))
+        Assert.Null(wrong.Text2Decrypt(secret))
+        Assert.NotEqual("0", wrong.ErrorCode)
+        de.PasswordKey = "pass key"
+        Assert.Null(de.Text2Decrypt(secret.Substring(0, 24)))
+        Assert.NotEqual("0", de.ErrorCode)
+        de.PasswordKey = "pass key"
+        Assert.Equal("Grüße, café", de.Text2Decrypt(en.Text2Encrypt("Grüße, café")))
+        Dim longKey As String = New String("k"c, 200)
+        en.PasswordKey = longKey
+        de.PasswordKey = longKey
+        Assert.Equal("Hello, world", de.Text2Decrypt(en.Text2Encrypt("Hello, world")))
+        Assert.Equal("0", de.ErrorCode)
     End Sub
 
     <Fact>
@@ -81,6 +92,8 @@ Public Class IvyEnTests
     Public Sub EncryptsAndDecryptsWithAKeyFile()
         Dim keyFile As String = Path.GetTempFileName()
         File.WriteAllText(keyFile, "the contents of a key file")
+        Dim bigKeyFile As String = Path.GetTempFileName()
+        File.WriteAllText(bigKeyFile, New String("x"c, 5000))
         Dim en As New Ivy
         en.PathToKeyFile = keyFile
         Dim secret As String = en.Text2Encrypt("sa password")
@@ -91,14 +104,18 @@ Public Class IvyEnTests
         Dim de As New Ivy
         de.PathToKeyFile = keyFile
         Assert.Equal("sa password", de.Text2Decrypt(secret))
+        en.PathToKeyFile = bigKeyFile
+        de.PathToKeyFile = bigKeyFile
+        Assert.Equal("sa password", de.Text2Decrypt(en.Text2Encrypt("sa password")))
+        Assert.Equal("0", de.ErrorCode)
     End Sub
 
     <Fact>
     Public Sub MakesPasswordsGuidsAndReversedText()
         Dim en As New Ivy
         Assert.Equal(12, en.GenerateRandomPassword(12).Length)
-        Assert.Equal(12, en.GenerateRandomPassword(12, 1).Length)
-        Assert.Equal(12, en.GenerateRandomPassword(12, 1, "key").Length)
+        Assert.Equal(32, Convert.FromBase64String(en.GenerateRandomPassword(20, 1)).Length)
+        Assert.Equal(32, Convert.FromBase64String(en.GenerateRandomPassword(20, 1, "key")).Length)
         Assert.NotEqual(Of String)(en.GenerateRandomPassword(16), en.GenerateRandomPassword(16))
         Assert.Null(en.GenerateRandomPassword(0))
         Assert.Equal("GenerateRandomPassword:Value can not be <=0", en.ErrorCode)

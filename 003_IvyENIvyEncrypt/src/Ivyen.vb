@@ -93,7 +93,7 @@ Public Class IvyEn
         Dim reChar As String
         Dim reValue As Double
         Dim padcount As Integer
-        Dim inne As Long
+        Dim inne As Decimal
         Dim yy As String = String.Empty
         If str Is Nothing OrElse str.Length = 0 Then
             If Me.mWriteErrorsToApplicationEventLog = True Then WriteToEventLog("CreateIGP:Null Value Error w341469", "IvyEN", EventLogEntryType.Error)
@@ -116,11 +116,11 @@ Public Class IvyEn
             For a = 0 To aluder.Count - 1
                 reValue += CType(aluder(a), Integer) * CType(Math.Ceiling(CType((str.Length * 3), Double)), Integer)
             Next
-            inne = System.Math.BigMul(CType(reValue, Integer), Integer.MaxValue)
+            inne = CDec(reValue) * Integer.MaxValue
             Dim reverseb As String = Me.ReverseText(System.Convert.ToString(inne, New System.Globalization.CultureInfo("", False)))
             reChar = inne.ToString()
             reChar = reChar + reverseb.ToString()
-            padcount = 32 - (reChar.Length)
+            padcount = Math.Max(0, 32 - (reChar.Length))
             Dim ss As String = StrDup(padcount, "~")
             Dim zz As String = Left(reChar.ToString() + ss.ToString, 32)
             aluder.Clear()
@@ -332,7 +332,8 @@ Public Class IvyEn
             Array.Clear(tmpByte, 0, 0)
             tmpByte = Nothing
             low = String.Empty
-            Dim gp As String = Left(IPGtmp.ToString(), IGPlength)
+            'an encrypted password is returned whole, so it can still be decrypted
+            Dim gp As String = If(zType = 1, IPGtmp, Left(IPGtmp.ToString(), IGPlength))
             IPGtmp = String.Empty
             GenerateRandomPassword = gp
         Catch ex As Exception
@@ -373,7 +374,8 @@ Public Class IvyEn
             Array.Clear(tmpByte, 0, 0)
             tmpByte = Nothing
             low = String.Empty
-            Dim gp As String = Left(IPGtmp.ToString(), IGPlength)
+            'an encrypted password is returned whole, so it can still be decrypted
+            Dim gp As String = If(zType = 1, IPGtmp, Left(IPGtmp.ToString(), IGPlength))
             IPGtmp = String.Empty
             GenerateRandomPassword = gp
         Catch ex As Exception
@@ -397,7 +399,7 @@ Public Class IvyEn
             Me.ErrorCode = "0"
             sText = Me.StripNullCharacters(sText).ToString()
             'Convert the String to Bytes
-            enc = System.Text.Encoding.ASCII.GetBytes(sText.ToCharArray())
+            enc = System.Text.Encoding.UTF8.GetBytes(sText.ToCharArray())
             HgpLength = HGP.Length
             sText = String.Empty
             sText = Nothing
@@ -491,17 +493,18 @@ Public Class IvyEn
                 ms = New MemoryStream(old)
                 CryptoStream = New CryptoStream(ms, cna.CreateDecryptor(HGPBytes, BytesIv), CryptoStreamMode.Read)
                 CryptoStream.Read(dec, 0, dec.Length)
-                CryptoStream.FlushFinalBlock()
 
                 ms.Close()
                 CryptoStream.Close()
             Catch
-                'shit happened and it failed
+                'a wrong key or damaged text: release the stream and report the failure
+                ms.Close()
+                Throw
             End Try
             '----------------------------------------------------------------------------------------------------------
             YaRANdomLen = String.Empty
             YaRANdomLen = Nothing
-            Return CType(Me.StripNullCharacters(System.Text.Encoding.ASCII.GetString(dec)), String)
+            Return CType(Me.StripNullCharacters(System.Text.Encoding.UTF8.GetString(dec)), String)
         Catch ex As System.Exception
             If Me.mWriteErrorsToApplicationEventLog = True Then WriteToEventLog("DecryptString: " + ex.Message.ToString(), "Ivy", EventLogEntryType.Warning)
             Me.ErrorCode = ex.Message.ToString()
@@ -527,7 +530,7 @@ Public Class IvyEn
             Me.ErrorCode = "0"
             strWork = vstrStringWithNulls.ToString()
             Do While intLocation > 0
-                intLocation = InStr(intLocation, vstrStringWithNulls.ToString(), Chr(0))    'Find the position of the first null
+                intLocation = InStr(intLocation, strWork.ToString(), Chr(0))    'Find the position of the first null
                 If intLocation > 0 Then
                     'Found one, remove it
                     strWork = Left$(strWork.ToString(), (intLocation - 1)) & Right$(strWork.ToString(), (strWork.Length - intLocation))
@@ -562,6 +565,7 @@ Public Class IvyEn
         Catch Ex As Exception
             Me.ErrorCode = "Unable to write to event log"
         Finally
+            objEventLog.Dispose()
             objEventLog = Nothing
         End Try
     End Sub
