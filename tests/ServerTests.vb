@@ -18,6 +18,18 @@ Public Class SpidmonTests
             Assert.Equal(2L, ds.Tables("SPIDS").Rows(0)("n"))
             Assert.Equal("", m.ErrorCode)
         End Using
+        Dim after As String = Nothing
+        Dim caller As New Threading.Thread(Sub()
+                                                Using m As New spidmon(StandIn.Server, StandIn.Db, False, "sa", StandIn.SaPassword)
+                                                End Using
+                                                With Threading.Thread.CurrentThread
+                                                    after = .CurrentCulture.Name & " " & .Priority.ToString() & " " & .IsBackground.ToString()
+                                                End With
+                                            End Sub)
+        caller.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        caller.Start()
+        caller.Join()
+        Assert.Equal("de-DE Normal False", after)
     End Sub
 
     <Fact>

@@ -106,6 +106,7 @@ Public Class spidmon
         Catch Ex As Exception
         Finally
             If Not objEventLog Is Nothing Then
+                objEventLog.Dispose()
                 objEventLog = Nothing
             End If
         End Try
@@ -123,13 +124,16 @@ Public Class spidmon
     ''' <param name="password">the login's password</param>
     Public Sub New(ByVal server As String, ByVal db As String, ByVal useWinAuth As Boolean, Optional ByVal login As String = "", Optional ByVal password As String = "")
         MyBase.New()
-
+        Dim caller As Thread = Threading.Thread.CurrentThread
+        Dim callerCulture As CultureInfo = caller.CurrentCulture
+        Dim callerUICulture As CultureInfo = caller.CurrentUICulture
+        Dim callerPriority As ThreadPriority = caller.Priority
+        Dim callerIsBackground As Boolean = caller.IsBackground
 
         Try
 
-            ' These settings change the calling thread itself, not just this object, and stay in
-            ' effect after the constructor returns, so all later work on that thread runs at
-            ' Lowest priority.
+            ' These settings change the calling thread itself while the connection opens; Finally
+            ' gives that thread its own settings back.
             Threading.Thread.CurrentThread.IsBackground = True
             Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo("en-US", False)
             Threading.Thread.CurrentThread.Priority = ThreadPriority.Lowest
@@ -178,6 +182,11 @@ Public Class spidmon
             'Write to Event Log
             WriteToEventLog(CType(19, String) & "~" & "spidmonitor-1-new:" & ex.Message.ToString(), "Odessa", EventLogEntryType.Error)
 
+        Finally
+            caller.IsBackground = callerIsBackground
+            caller.Priority = callerPriority
+            caller.CurrentCulture = callerCulture
+            caller.CurrentUICulture = callerUICulture
         End Try
 
     End Sub
