@@ -37,9 +37,9 @@ Public Class SQLDSx
 
 #Region "ErrHandler/LogRoutine"
     ''' <summary>
-    ''' Builds a message from the error number and routes it. Every branch writes both the event
-    ''' log and the error file. Codes 446, 91, 9 and 4060 show no message box; all other codes
-    ''' do.
+    ''' Builds a message from the error number and routes it. Every branch writes the error file,
+    ''' and the event log when ErrorsToEventLog is on. Codes 446, 91, 9 and 4060 show no message
+    ''' box; all other codes do.
     ''' </summary>
     Friend Sub ErrHandler(ByVal errornum As Integer, ByVal errString As String, ByVal fromWhere As String, ByVal pathToErrFile As String)
         If errornum = 0 Then
@@ -165,14 +165,15 @@ Public Class SQLDSx
         End Select
     End Sub
     ''' <summary>
-    ''' Any failure, including lacking the rights to check or register the source, is swallowed.
-    ''' Logging therefore never raises into the caller.
+    ''' Writes nothing unless ErrorsToEventLog is on. Any failure, including lacking the rights to
+    ''' check or register the source, is swallowed. Logging therefore never raises into the caller.
     ''' </summary>
     Private Sub WriteToEventLog(ByVal Entry As String, _
                                 Optional ByVal AppName As String = "SQLDS", _
                                 Optional ByVal EventType As  _
                                 EventLogEntryType = EventLogEntryType.Information, _
                                 Optional ByVal LogName As String = "Application")
+        If Not mWriteErrorsToApplicationEventLog Then Exit Sub
         Dim objEventLog As New EventLog
 
         Try
@@ -188,6 +189,7 @@ Public Class SQLDSx
             objEventLog.WriteEntry(Entry, EventType)
         Catch Ex As Exception
         Finally
+            objEventLog.Dispose()
             objEventLog = Nothing
         End Try
     End Sub
@@ -196,6 +198,7 @@ Public Class SQLDSx
     ''' path is ignored, and I/O errors such as a locked file are swallowed.
     ''' </summary>
     Private Sub WriteToErrorLog(ByVal str As String, ByVal path As String)
+        Dim fs As IO.FileStream = Nothing
         Try
             If Len(str) = 0 OrElse str = Nothing Then
                 Exit Sub
@@ -213,7 +216,7 @@ Public Class SQLDSx
             ' between machines.
             Dim localstr As String = Now & vbCrLf
             ' Append creates the file if it does not exist.
-            Dim fs As New IO.FileStream(path.ToString, IO.FileMode.Append)
+            fs = New IO.FileStream(path.ToString, IO.FileMode.Append)
             ' ASCII replaces every non-ASCII character with "?".
             Dim sw As New IO.StreamWriter(fs, System.Text.Encoding.ASCII)
             sw.Write(localstr & str & vbCrLf & vbCrLf)
@@ -223,6 +226,11 @@ Public Class SQLDSx
             fs = Nothing
             sw = Nothing
         Catch Ex As Exception
+            ' A failed write still closes the file; a failure there is swallowed too.
+            Try
+                If Not fs Is Nothing Then fs.Close()
+            Catch
+            End Try
         End Try
     End Sub
 #End Region
@@ -373,6 +381,7 @@ Public Class SQLDSx
         mPWD = Nothing
         mUID = Nothing
         mError = Nothing
+        IsDisposed = True
     End Sub
 
 
