@@ -31,6 +31,7 @@ Public Class CfgReader
         Catch Ex As Exception
 
         Finally
+            objEventLog.Dispose()
             objEventLog = Nothing
         End Try
 
