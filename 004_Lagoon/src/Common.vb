@@ -245,6 +245,7 @@ Module Common
             ErrInfo = ex.Message
 
         Finally
+            If Not RSK Is Nothing Then RSK.Close()
             If ErrInfo.Length = 0 AndAlso retVal.Length = 0 Then
                 ErrInfo = "No value found for requested registry key"
             End If
@@ -816,6 +817,7 @@ Module Common
 #Region "Build dsFile and Html"
 
     Friend Sub ReadDs3file()
+        Dim readFileString As StreamReader
 
         Try
 
@@ -823,7 +825,6 @@ Module Common
             Dim readstring As StreamReader
             Dim strLine As String = String.Empty
             Dim datas As DataSet
-            Dim readFileString As StreamReader
             Dim StrReadLine As String
             Dim DataTbl As DataTable
             Dim dr As DataRow
@@ -904,6 +905,7 @@ Module Common
 
 
         Catch ex As Exception
+            If Not readFileString Is Nothing Then readFileString.Close()
             If Err.Number <> 0 Then ErrHandler(Err.Number, Err.Description, System.Reflection.MethodInfo.GetCurrentMethod.Name.ToString)
         End Try
     End Sub
