@@ -21,6 +21,17 @@ Public Class MainWindowTests
         Assert.Contains("Objects Added in the Last N'Hours", children)
         Dim menus = f.Menu.MenuItems.Cast(Of MenuItem).SelectMany(Function(m) m.MenuItems.Cast(Of MenuItem)).Select(Function(m) m.Text.Replace("&", "")).ToArray()
         Assert.Equal({"Register SQL Servers", "Options", "Exit", "Chart", "About"}, menus)
+
+        ' An error log that cannot be written is reported once, not again for each report of it.
+        Dim logPath As String = Common.errlogpath
+        Common.errlogpath = "/missing/ErrorLog.txt"
+        Using d As New Dialogs(), unblock As New Windows.Forms.Timer With {.Interval = 50}
+            AddHandler unblock.Tick, Sub() If d.Texts.Count > 1 Then Common.errlogpath = logPath
+            unblock.Start()
+            Common.ErrHandler(91, "probe", "StartsWith")
+            Assert.Single(d.Texts)
+        End Using
+        Common.errlogpath = logPath
         f.Close()
         File.Delete(Common.sAppPAth & "/c7f/odregsvr.odx")
     End Sub

@@ -108,14 +108,14 @@ Module Common
                         hProc = GetProcAddress(hLib, "IsThemeActive")
                         If Not hProc.Equals(IntPtr.Zero) Then
                             If IsThemeActive() Then
-                                Return IsAppThemed()
+                                XPThemesEnabled = IsAppThemed()
                             End If
                         End If
                     End If
                     FreeLibrary(hLib)
                 End If
             End If
-            Return False
+            Return XPThemesEnabled
         Catch ex As Exception
             If Err.Number <> 0 Then ErrHandler(Err.Number, Err.Description, System.Reflection.MethodInfo.GetCurrentMethod.Name.ToString)
         End Try
@@ -1249,10 +1249,17 @@ Module Common
 
 
         Catch ex As Exception
-            If Err.Number <> 0 Then ErrHandler(Err.Number, Err.Description, System.Reflection.MethodInfo.GetCurrentMethod.Name.ToString)
+            ' A log that cannot be written is reported once; that report's own entry is not
+            ' tried again.
+            If Err.Number <> 0 AndAlso Not errorLogFailing Then
+                errorLogFailing = True
+                ErrHandler(Err.Number, Err.Description, System.Reflection.MethodInfo.GetCurrentMethod.Name.ToString)
+                errorLogFailing = False
+            End If
 
         End Try
     End Sub
+    Private errorLogFailing As Boolean
 
     REM Passwords
     Private mModLevel As String = "YOUR_PASSWORD_KEY"
@@ -1699,7 +1706,7 @@ Module Common
                 Exit Function
             End If
 
-            dblVal = CDbl(Replace(CStr(dblVal), ",", "."))
+            dblVal = Double.Parse(Replace(CStr(dblVal), ",", "."), System.Globalization.CultureInfo.InvariantCulture)
 
             Dim strRef As String = String.Empty
 

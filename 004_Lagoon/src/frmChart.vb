@@ -29,6 +29,8 @@ Public Class frmChart
             Next
             g.DrawEllipse(System.Drawing.Pens.Black, rect)
         End With
+        brush.Dispose()
+        g.Dispose()
     End Sub
 
     Private Sub btnRun_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRun.Click

@@ -208,8 +208,9 @@ Partial Public Class frmDBbreakdown
 
                     ds = Lagoon.QueryString("xtype", sSQL_text, dbname, 30)
 
-                    ' When several rows come back, the last row's xtype wins. objType is not reset
-                    ' for each item, so when no row comes back the previous item's type is reused.
+                    ' When several rows come back, the last row's xtype wins. When no row comes
+                    ' back the item gets no group.
+                    objType = String.Empty
                     For Each dsRow In ds.Tables(0).Rows
                         objType = LTrim(RTrim(dsRow.Item(0)))
                     Next
@@ -499,6 +500,10 @@ Partial Public Class frmDBbreakdown
             End Select
 
         Catch ex As Exception
+            ' A failure part way still releases the contents file and the status window.
+            If Not m_streamWriter Is Nothing Then m_streamWriter.Close()
+            If Not fs Is Nothing Then fs.Close()
+            If Not StatusForm Is Nothing Then StatusForm.Close()
             If Err.Number <> 0 Then ErrHandler(Err.Number, Err.Description, System.Reflection.MethodInfo.GetCurrentMethod.Name.ToString)
         End Try
     End Sub

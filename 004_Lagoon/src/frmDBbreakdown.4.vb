@@ -42,7 +42,7 @@ Partial Public Class frmDBbreakdown
                             DS = Common.QueryString("xxx", Common.TableCreateDate(tbl), dbname, 30)
                         End If
 
-                        If Not DS Is Nothing Then
+                        If Not DS Is Nothing AndAlso DS.Tables.Count > 0 Then
                             ' Each field name read through dr(...) must match the column name the
                             ' Common query returns. DataRow throws ArgumentException for an
                             ' unknown name, which lands in the Catch, so the whole section comes
@@ -80,7 +80,7 @@ Partial Public Class frmDBbreakdown
                             DS = Common.QueryString("xxx", Common.TableSize(tbl), dbname, 30)
                         End If
 
-                        If Not DS Is Nothing Then ' this is necesary for empty array results
+                        If Not DS Is Nothing AndAlso DS.Tables.Count > 0 Then ' this is necesary for empty array results
                             For Each dr In DS.Tables(0).Rows
                                 sRet = sRet & "<tr>"
                                 sRet = sRet & "<td vAlign=top align=left><font size=2 face=Arial, Helvetica, sans-serif>" & Common.ManageBioNullStr(dr("Number of Rows")) & "</font></td>"
@@ -132,7 +132,7 @@ Partial Public Class frmDBbreakdown
                             DS = Common.QueryString("xxx", Common.TableSchema1(tbl), dbname, 30)
                         End If
 
-                        If Not DS Is Nothing Then
+                        If Not DS Is Nothing AndAlso DS.Tables.Count > 0 Then
                             For Each dr In DS.Tables(0).Rows
                                 sRet = sRet & "<tr>"
                                 sRet = sRet & "<td vAlign=top align=left><font size=2 face=Arial, Helvetica, sans-serif>" & Common.ManageBioNullStr(dr("Column_Name")) & "</font></td>"
@@ -178,7 +178,7 @@ Partial Public Class frmDBbreakdown
                             DS = Common.QueryString("xxx", Common.Triggers(tbl), dbname, 30)
                         End If
 
-                        If Not DS Is Nothing Then
+                        If Not DS Is Nothing AndAlso DS.Tables.Count > 0 Then
                             For Each dr In DS.Tables(0).Rows
                                 sRet = sRet & "<tr>"
                                 sRet = sRet & "<td vAlign=top align=left><font size=2 face=Arial, Helvetica, sans-serif>" & Common.ManageBioNullStr(dr("Trigger_name")) & "</font></td>"
@@ -212,7 +212,7 @@ Partial Public Class frmDBbreakdown
                             DS = Common.QueryString("xxx", Common.FindForeignKeyTable(mObject), dbname, 30)
                         End If
 
-                        If Not DS Is Nothing Then
+                        If Not DS Is Nothing AndAlso DS.Tables.Count > 0 Then
                             For Each dr In DS.Tables(0).Rows
                                 sRet = sRet & "<tr>"
                                 sRet = sRet & "<td vAlign=top align=left><font size=2 face=Arial, Helvetica, sans-serif>" & Common.ManageBioNullStr(dr("Foreign Key Table")) & "</font></td>"
@@ -242,7 +242,7 @@ Partial Public Class frmDBbreakdown
                             DS = Common.QueryString("xxx", Common.ObjectDependsOn(mObject), dbname, 30)
                         End If
 
-                        If Not DS Is Nothing Then
+                        If Not DS Is Nothing AndAlso DS.Tables.Count > 0 Then
                             For Each dr In DS.Tables(0).Rows
                                 sRet = sRet & "<tr>"
                                 sRet = sRet & "<td vAlign=top align=left><font size=2 face=Arial, Helvetica, sans-serif>" & Common.ManageBioNullStr(dr("Object Name")) & "</font></td>"
@@ -278,7 +278,7 @@ Partial Public Class frmDBbreakdown
                             DS = Common.QueryString("xxx", Common.TableDefaults(tbl), dbname, 30)
                         End If
 
-                        If Not DS Is Nothing Then
+                        If Not DS Is Nothing AndAlso DS.Tables.Count > 0 Then
                             For Each dr In DS.Tables(0).Rows
                                 sRet = sRet & "<tr>"
                                 sRet = sRet & "<td vAlign=top align=left><font size=2 face=Arial, Helvetica, sans-serif>" & Common.ManageBioNullStr(dr("Default_Name")) & "</font></td>"
@@ -316,7 +316,7 @@ Partial Public Class frmDBbreakdown
                             DS = Common.QueryString("xxx", Common.TableRules(tbl), dbname, 30)
                         End If
 
-                        If Not DS Is Nothing Then
+                        If Not DS Is Nothing AndAlso DS.Tables.Count > 0 Then
                             For Each dr In DS.Tables(0).Rows
                                 sRet = sRet & "<tr>"
                                 sRet = sRet & "<td vAlign=top align=left><font size=2 face=Arial, Helvetica, sans-serif>" & Common.ManageBioNullStr(dr("Rule Name")) & "</font></td>"
@@ -393,7 +393,7 @@ Partial Public Class frmDBbreakdown
                             DS = Common.QueryString("xxx", Common.TableCreateDate(tbl), dbname, 30)
                         End If
 
-                        If Not DS Is Nothing Then
+                        If Not DS Is Nothing AndAlso DS.Tables.Count > 0 Then
                             For Each dr In DS.Tables(0).Rows
                                 sRet = sRet & "<tr>"
                                 sRet = sRet & "<td vAlign=top align=left><font size=2 face=Arial, Helvetica, sans-serif><strong>View Creation Date:</strong> " & Common.ManageBioNullStr(dr("Creation date")) & "</font></td>"
@@ -450,7 +450,7 @@ Partial Public Class frmDBbreakdown
                             DS = Common.QueryString("xxx", Common.ObjectDependsOn(mObject), dbname, 30)
                         End If
 
-                        If Not DS Is Nothing Then
+                        If Not DS Is Nothing AndAlso DS.Tables.Count > 0 Then
                             For Each dr In DS.Tables(0).Rows
                                 sRet = sRet & "<tr>"
                                 sRet = sRet & "<td vAlign=top align=left><font size=2 face=Arial, Helvetica, sans-serif>" & Common.ManageBioNullStr(dr("Object Name")) & "</font></td>"
@@ -490,7 +490,7 @@ Partial Public Class frmDBbreakdown
                             DS = Common.QueryString("xxx", Common.ViewRPT(vew), dbname, 30)
                         End If
 
-                        If Not DS Is Nothing Then
+                        If Not DS Is Nothing AndAlso DS.Tables.Count > 0 Then
                             For Each dr In DS.Tables(0).Rows
                                 sRet = sRet & "<tr>"
                                 sRet = sRet & "<td vAlign=top align=left><font size=2 face=Arial, Helvetica, sans-serif>" & Common.ManageBioNullStr(dr("Column_Name")) & "</font></td>"
@@ -534,7 +534,7 @@ Partial Public Class frmDBbreakdown
                             DS = Common.QueryString("xxx", Common.TableCreateDate(tbl), dbname, 30)
                         End If
 
-                        If Not DS Is Nothing Then
+                        If Not DS Is Nothing AndAlso DS.Tables.Count > 0 Then
                             For Each dr In DS.Tables(0).Rows
                                 sRet = sRet & "<tr>"
                                 sRet = sRet & "<td vAlign=top align=left><font size=2 face=Arial, Helvetica, sans-serif><strong>Stored Procedure Creation Date:</strong> " & Common.ManageBioNullStr(dr("Creation date")) & "</font></td>"
@@ -555,7 +555,7 @@ Partial Public Class frmDBbreakdown
                             DS = Common.QueryString("xxx", Common.ObjectDependsOn(mObject), dbname, 30)
                         End If
 
-                        If Not DS Is Nothing Then
+                        If Not DS Is Nothing AndAlso DS.Tables.Count > 0 Then
                             For Each dr In DS.Tables(0).Rows
                                 sRet = sRet & "<tr>"
                                 sRet = sRet & "<td vAlign=top align=left><font size=2 face=Arial, Helvetica, sans-serif>" & Common.ManageBioNullStr(dr("Object Name")) & "</font></td>"
@@ -595,7 +595,7 @@ Partial Public Class frmDBbreakdown
                             DS = Common.QueryString("xxx", Common.ProcParamsRPT(prcName), dbname, 30)
                         End If
 
-                        If Not DS Is Nothing Then
+                        If Not DS Is Nothing AndAlso DS.Tables.Count > 0 Then
                             For Each dr In DS.Tables(0).Rows
                                 sRet = sRet & "<tr>"
                                 sRet = sRet & "<td vAlign=top align=left><font size=2 face=Arial, Helvetica, sans-serif>" & Common.ManageBioNullStr(dr("Column_Name")) & "</font></td>"
@@ -636,13 +636,13 @@ Partial Public Class frmDBbreakdown
                             DS = Common.QueryString("xxx", Common.ProcTextRPT(ProcTxt), dbname, 30)
                         End If
 
-                        If Not DS Is Nothing Then
+                        If Not DS Is Nothing AndAlso DS.Tables.Count > 0 Then
                             ' Each returned row becomes its own table row and its own <pre> block.
                             ' Text spread over several rows therefore prints as consecutive
                             ' blocks, in the order the rows arrive.
                             For Each dr In DS.Tables(0).Rows
                                 sRet = sRet & "<tr>"
-                                sRet = sRet & "<td vAlign=top align=left><font size=3 face=Arial, Helvetica, sans-serif><pre>" & Common.ManageBioNullStr(dr("text")) & "</pre></font></td>"
+                                sRet = sRet & "<td vAlign=top align=left><font size=3 face=Arial, Helvetica, sans-serif><pre>" & System.Net.WebUtility.HtmlEncode(Common.ManageBioNullStr(dr("text"))) & "</pre></font></td>"
                                 sRet = sRet & "</tr>"
                             Next
                             sRet = sRet & "<tr>"
@@ -673,7 +673,7 @@ Partial Public Class frmDBbreakdown
                             DS = Common.QueryString("xxx", Common.TableCreateDate(tbl), dbname, 30)
                         End If
 
-                        If Not DS Is Nothing Then
+                        If Not DS Is Nothing AndAlso DS.Tables.Count > 0 Then
                             For Each dr In DS.Tables(0).Rows
                                 sRet = sRet & "<tr>"
                                 sRet = sRet & "<td vAlign=top align=left><font size=2 face=Arial, Helvetica, sans-serif><strong>Function Creation Date:</strong> " & Common.ManageBioNullStr(dr("Creation date")) & "</font></td>"
@@ -694,7 +694,7 @@ Partial Public Class frmDBbreakdown
                             DS = Common.QueryString("xxx", Common.ObjectDependsOn(mObject), dbname, 30)
                         End If
 
-                        If Not DS Is Nothing Then
+                        If Not DS Is Nothing AndAlso DS.Tables.Count > 0 Then
                             For Each dr In DS.Tables(0).Rows
                                 sRet = sRet & "<tr>"
                                 sRet = sRet & "<td vAlign=top align=left><font size=2 face=Arial, Helvetica, sans-serif>" & Common.ManageBioNullStr(dr("Object Name")) & "</font></td>"
@@ -736,7 +736,7 @@ Partial Public Class frmDBbreakdown
                             DS = Common.QueryString("xxx", Common.FunctionParamsRPT(frmname), dbname, 30)
                         End If
 
-                        If Not DS Is Nothing Then
+                        If Not DS Is Nothing AndAlso DS.Tables.Count > 0 Then
                             For Each dr In DS.Tables(0).Rows
                                 sRet = sRet & "<tr>"
                                 sRet = sRet & "<td vAlign=top align=left><font size=2 face=Arial, Helvetica, sans-serif>" & Common.ManageBioNullStr(dr("Parameter_name")) & "</font></td>"
@@ -779,12 +779,12 @@ Partial Public Class frmDBbreakdown
                             DS = Common.QueryString("xxx", Common.ProcTextRPT(ProcTxt), dbname, 30)
                         End If
 
-                        If Not DS Is Nothing Then
+                        If Not DS Is Nothing AndAlso DS.Tables.Count > 0 Then
                             ' This behaves like the procedure source section: one <pre> block per
                             ' returned row of the "text" field.
                             For Each dr In DS.Tables(0).Rows
                                 sRet = sRet & "<tr>"
-                                sRet = sRet & "<td vAlign=top align=left><font size=3 face=Arial, Helvetica, sans-serif><pre>" & Common.ManageBioNullStr(dr("text")) & "</pre></font></td>"
+                                sRet = sRet & "<td vAlign=top align=left><font size=3 face=Arial, Helvetica, sans-serif><pre>" & System.Net.WebUtility.HtmlEncode(Common.ManageBioNullStr(dr("text"))) & "</pre></font></td>"
                                 sRet = sRet & "</tr>"
                             Next
                             sRet = sRet & "<tr>"

@@ -94,12 +94,13 @@ Partial Public Class frmDBbreakdown
                 Dim tmpStr As String
                 tmpStr = "set nocount on "
                 ' syscomments can hold several rows for one object when its text is long, so
-                ' DISTINCT keeps each procedure listed once. Encrypted procedures are left out.
+                ' DISTINCT keeps each procedure listed once, and with DISTINCT the order is by the
+                ' listed column. Encrypted procedures are left out.
                 tmpStr += "SELECT DISTINCT user_name(uid) + '.' + dbo.sysobjects.name AS name "
                 tmpStr += "FROM dbo.sysobjects INNER JOIN "
                 tmpStr += "dbo.syscomments ON dbo.sysobjects.id = dbo.syscomments.id "
                 tmpStr += "WHERE (dbo.syscomments.encrypted = 0) AND (dbo.sysobjects.xtype = 'p') "
-                tmpStr += "order by dbo.sysobjects.name "
+                tmpStr += "order by 1 "
 
                 Dim objDs As New DataSet()
                 objDs.Locale = New CultureInfo("", False)
@@ -128,12 +129,13 @@ Partial Public Class frmDBbreakdown
 
                 Dim tmpStr As String
                 tmpStr = "set nocount on "
-                ' Encrypted functions are left out by the encrypted = 0 filter.
-                tmpStr += "SELECT user_name(uid) + '.' + dbo.sysobjects.name AS 'Name' "
+                ' Encrypted functions are left out by the encrypted = 0 filter; DISTINCT lists a
+                ' function whose text spans several syscomments rows once.
+                tmpStr += "SELECT DISTINCT user_name(uid) + '.' + dbo.sysobjects.name AS 'Name' "
                 tmpStr += "FROM dbo.sysobjects INNER JOIN "
                 tmpStr += "dbo.syscomments ON dbo.sysobjects.id = dbo.syscomments.id "
                 tmpStr += "WHERE  (dbo.syscomments.encrypted = 0) AND (dbo.sysobjects.xtype in ('if','tf','fn')) "
-                tmpStr += "order by dbo.sysobjects.name "
+                tmpStr += "order by 1 "
 
                 Dim objDs As New DataSet()
                 objDs.Locale = New CultureInfo("", False)

@@ -367,6 +367,7 @@ Public Class frmGridChild
                     Call ErrHandler(469, mSpidMon.ErrorCode.ToString, "RunIB:spidmonitor.dll")
                     Me.Close()
                     mSpidMon = Nothing
+                    Exit Sub
                 End If
             End If
             If Object.Equals(CType(DataGrid1.DataSource, DataSet), IBdataSet) Then

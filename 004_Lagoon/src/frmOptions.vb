@@ -77,34 +77,37 @@ Public Class frmOptions
         End Try
     End Function
 
-    Private Sub SaveOptions()
+    ''' <summary>
+    ''' Returns True only when every value was written.
+    ''' </summary>
+    Private Function SaveOptions() As Boolean
         Dim i As Integer
         Try
             ' An empty box stores defaultBioPath, never an empty string.
             If txtBioPath.Text.Length > 0 Then
-                WriteToRegistry(RegistryHive.LocalMachine, "SOFTWARE\FensaRel\Odessa\options", "biosavepath", txtBioPath.Text.ToString)
+                SaveOptions = WriteToRegistry(RegistryHive.LocalMachine, "SOFTWARE\FensaRel\Odessa\options", "biosavepath", txtBioPath.Text.ToString)
             Else
-                WriteToRegistry(RegistryHive.LocalMachine, "SOFTWARE\FensaRel\Odessa\options", "biosavepath", defaultBioPath.ToString)
+                SaveOptions = WriteToRegistry(RegistryHive.LocalMachine, "SOFTWARE\FensaRel\Odessa\options", "biosavepath", defaultBioPath.ToString)
             End If
 
             ' Stored as the text "True" or "False"; Load compares it ignoring case.
             If chkUseSavePath.CheckState = CheckState.Checked Then
-                WriteToRegistry(RegistryHive.LocalMachine, "SOFTWARE\FensaRel\Odessa\options", "biosave", "True")
+                SaveOptions = WriteToRegistry(RegistryHive.LocalMachine, "SOFTWARE\FensaRel\Odessa\options", "biosave", "True") AndAlso SaveOptions
             Else
-                WriteToRegistry(RegistryHive.LocalMachine, "SOFTWARE\FensaRel\Odessa\options", "biosave", "False")
+                SaveOptions = WriteToRegistry(RegistryHive.LocalMachine, "SOFTWARE\FensaRel\Odessa\options", "biosave", "False") AndAlso SaveOptions
             End If
 
             ' Calling this also refreshes BioBrowserName, so the name in memory matches the code
             ' written below.
             i = GetWhichBrowser()
-            WriteToRegistry(RegistryHive.LocalMachine, "SOFTWARE\FensaRel\Odessa\options", "biobrowser", i.ToString)
+            SaveOptions = WriteToRegistry(RegistryHive.LocalMachine, "SOFTWARE\FensaRel\Odessa\options", "biobrowser", i.ToString) AndAlso SaveOptions
 
         Catch ex As Exception
             If Err.Number Then
                 ErrHandler(Err.Number, Err.Description, System.Reflection.MethodInfo.GetCurrentMethod.Name.ToString)
             End If
         End Try
-    End Sub
+    End Function
 
     Private Sub frmOptions_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
@@ -177,8 +180,11 @@ Public Class frmOptions
             Exit Sub
         End If
 
-        SaveOptions()
-        If Err.Number = 0 Then MsgBox("Options Saved", MsgBoxStyle.Information, mInfoMessageTitle)
+        If SaveOptions() Then
+            MsgBox("Options Saved", MsgBoxStyle.Information, mInfoMessageTitle)
+        Else
+            MsgBox("Options not saved", MsgBoxStyle.Exclamation, mInfoMessageTitle)
+        End If
     End Sub
 
 
@@ -192,8 +198,8 @@ Public Class frmOptions
             If fbd.ShowDialog = 1 Then
                 ' Strips leading and trailing spaces from the chosen folder.
                 txtBioPath.Text = LTrim(RTrim(fbd.SelectedPath))
-                fbd.Dispose()
             End If
+            fbd.Dispose()
         Catch ex As Exception
             If Err.Number Then
                 ErrHandler(Err.Number, Err.Description, System.Reflection.MethodInfo.GetCurrentMethod.Name.ToString)

@@ -9,7 +9,7 @@ Module modGrid
     ''' <summary>
     ''' Widens each visible column in the table style named strMappingName to fit its header and the
     ''' values of the rows on screen. It returns without changes when the grid has no data source,
-    ''' the source is neither a DataSet nor a DataTable, or the table has no rows.
+    ''' the source is neither a DataSet nor a DataTable, no table is found, or the table has no rows.
     ''' </summary>
     Public Sub AutoSizeDataGridColumns(ByVal dgData As DataGrid, ByVal strMappingName As String, ByVal intPadding As Integer)
         'This function automatically sizes each column has to take into account both the header and the data in the column.
@@ -45,7 +45,7 @@ Module modGrid
             System.Reflection.MethodInfo.GetCurrentMethod.Name.ToString)
         End Try
 
-        If dtTable.Rows.Count = 0 Then Return
+        If dtTable Is Nothing OrElse dtTable.Rows.Count = 0 Then Return
 
         Try
             dgData.BeginInit()

@@ -223,6 +223,7 @@ Public Module StartUp
             End If
             ' This blocks until the main form closes, and the mutex is held for that whole time.
             Application.Run(New frmMain)
+            GC.KeepAlive(m)
 
         Catch ex As Exception
             If (Err.Number <> 0) Then Common.ErrHandler(Err.Number, Err.Description, System.Reflection.MethodBase.GetCurrentMethod().Name.ToString())

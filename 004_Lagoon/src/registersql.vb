@@ -145,8 +145,8 @@ Public Class registersql
                     End If
                 Next
             Else
-                ' With no "~" the whole file content is one server name.
-                ListBox1.Items.Add(strstring)
+                ' With no "~" the whole file content is one server name; an empty file holds none.
+                If Len(strstring) > 0 Then ListBox1.Items.Add(strstring)
             End If
             If Not stRead Is Nothing Then
                 stRead.Close()
