@@ -10,7 +10,7 @@ bash stubs/standin.sh
 set -a
 . stubs/standin.env
 set +a
-dotnet build 004_Lagoon/src/Lagoon.vbproj -nologo -v q -clp:ErrorsOnly
-cd 004_Lagoon/src/bin/Debug/net48
+dotnet build Lagoon/Lagoon.vbproj -nologo -v q -clp:ErrorsOnly
+cd Lagoon/bin/Debug/net48
 if [ -n "${DISPLAY:-}" ]; then exec mono Lagoon.exe; fi
 exec xvfb-run -a -s "-screen 0 1280x1024x24" mono Lagoon.exe
