@@ -19,7 +19,6 @@ Module Common
     Friend blnCancel As Boolean
     REM Tells whether to record to HDD or Grid
     Declare Auto Function LoadLibrary Lib "kernel32.dll" Alias "LoadLibrary" (ByVal lpFileName As String) As IntPtr
-    Declare Function MyFunc Lib "unmanaged.dll" Alias "MyFunc" (ByVal i As Int32) As Int32
 
     Friend F1 As frmMain
 

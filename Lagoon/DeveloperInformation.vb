@@ -8,8 +8,8 @@ Imports System.Object
 
 Imports System.Environment
 Imports Microsoft.VisualBasic
-Imports IvyEnterprise
-Imports SpidsWinApp
+Imports IvyEN.IvyEncrypt
+Imports spidmonitor
 Imports System.ComponentModel
 
 ''' <summary>
