@@ -7,20 +7,19 @@ Public Class CfgReader
 
     ''' <summary>
     ''' Exceptions are swallowed so that logging never throws back into callers. Creating an event
-    ''' source needs administrative rights, so on first use without them nothing is written. The
-    ''' default EventType 4 is Information.
+    ''' source needs administrative rights, so on first use without them nothing is written.
     ''' </summary>
     Private Sub WriteToEventLog(ByVal Entry As String, _
                             Optional ByVal AppName As String = "Ivy Encryption Engine", _
-                            Optional ByVal EventType As EventLogEntryType = 4, _
+                            Optional ByVal EventType As EventLogEntryType = EventLogEntryType.Information, _
                             Optional ByVal LogName As String = "Application")
 
         Dim objEventLog As New EventLog()
 
         Try
             'Register the App as an Event Source
-            If Not objEventLog.SourceExists(AppName) Then
-                objEventLog.CreateEventSource(AppName, LogName)
+            If Not EventLog.SourceExists(AppName) Then
+                EventLog.CreateEventSource(AppName, LogName)
             End If
 
             objEventLog.Source = AppName
@@ -38,7 +37,6 @@ Public Class CfgReader
     End Sub
 
 #Region "member vars"
-    Dim m As [Reflection].MethodInfo
     Private Doc As New XmlDocument
     Dim doesExist As Boolean = False
 #End Region
