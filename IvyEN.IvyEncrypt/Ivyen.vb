@@ -88,13 +88,13 @@ Public Class IvyEn
     Private Function CreateIGP(ByVal str As String) As String
         'NOTE: many of errors can be logged to event log
         Dim a As Integer
-        Dim aluder As New ArrayList
+        Dim charCodes As New ArrayList
         Dim x As Integer
-        Dim reChar As String
-        Dim reValue As Double
+        Dim keyText As String
+        Dim total As Double
         Dim padcount As Integer
-        Dim inne As Decimal
-        Dim yy As String = String.Empty
+        Dim product As Decimal
+        Dim character As String = String.Empty
         If str Is Nothing OrElse str.Length = 0 Then
             If Me.mWriteErrorsToApplicationEventLog = True Then WriteToEventLog("CreateIGP:Null Value Error w341469", "IvyEN", EventLogEntryType.Error)
             Me.ErrorCode = "CreateIGP:Null Value Error w341469"
@@ -103,30 +103,30 @@ Public Class IvyEn
 
         Try
             For x = 0 To str.Length - 1
-                yy = String.Empty
-                yy = Mid(str.ToString(), x + 1, 1).ToString()
-                aluder.Add(AscW(yy))
+                character = String.Empty
+                character = Mid(str, x + 1, 1)
+                charCodes.Add(AscW(character))
             Next
-            For a = 0 To aluder.Count - 1
-                reValue += CType(aluder(a), Double)
+            For a = 0 To charCodes.Count - 1
+                total += CType(charCodes(a), Double)
             Next a
 
-            reValue = System.Convert.ToDouble(Math.Round(CType(CInt(Math.Ceiling(32 * reValue)), Decimal), 0))
+            total = System.Convert.ToDouble(Math.Round(CType(CInt(Math.Ceiling(32 * total)), Decimal), 0))
 
-            For a = 0 To aluder.Count - 1
-                reValue += CType(aluder(a), Integer) * CType(Math.Ceiling(CType((str.Length * 3), Double)), Integer)
+            For a = 0 To charCodes.Count - 1
+                total += CType(charCodes(a), Integer) * str.Length * 3
             Next
-            inne = CDec(reValue) * Integer.MaxValue
-            Dim reverseb As String = Me.ReverseText(System.Convert.ToString(inne, New System.Globalization.CultureInfo("", False)))
-            reChar = inne.ToString()
-            reChar = reChar + reverseb.ToString()
-            padcount = Math.Max(0, 32 - (reChar.Length))
-            Dim ss As String = StrDup(padcount, "~")
-            Dim zz As String = Left(reChar.ToString() + ss.ToString, 32)
-            aluder.Clear()
-            aluder = Nothing
-            yy = String.Empty
-            Return zz
+            product = CDec(total) * Integer.MaxValue
+            Dim reversed As String = Me.ReverseText(System.Convert.ToString(product, New System.Globalization.CultureInfo("", False)))
+            keyText = product.ToString()
+            keyText = keyText + reversed
+            padcount = Math.Max(0, 32 - (keyText.Length))
+            Dim padding As String = StrDup(padcount, "~")
+            Dim passKey As String = Left(keyText + padding, 32)
+            charCodes.Clear()
+            charCodes = Nothing
+            character = String.Empty
+            Return passKey
         Catch ex As System.OverflowException
             If Me.mWriteErrorsToApplicationEventLog = True Then WriteToEventLog("GetSetAluder:" + ex.Message.ToString(), "Ivy", EventLogEntryType.Error)
             Me.ErrorCode = ex.Message.ToString()
@@ -151,19 +151,17 @@ Public Class IvyEn
                 Me.ErrorCode = "Null value for property PasswordKey. You must provide a password"
                 Exit Function
             End If
-            Dim eNewStr As String = String.Empty : Dim oldStr As String = String.Empty
-            oldStr = sText.ToString()
+            Dim encrypted As String = String.Empty
             If mPathToKeyFile.Length > 0 AndAlso Me.mUseKeyFile = True Then
-                Dim txt As String = ReadKeyFile(mPathToKeyFile.ToString())
-                eNewStr = EncryptString(oldStr.ToString(), txt.ToString)
-                eNewStr = EncryptString(eNewStr.ToString(), CreateIGP(txt.ToString()).ToString)
-                txt = String.Empty : txt = Nothing
+                Dim keyText As String = ReadKeyFile(mPathToKeyFile)
+                encrypted = EncryptString(sText, keyText.ToString)
+                encrypted = EncryptString(encrypted.ToString(), CreateIGP(keyText.ToString()).ToString)
+                keyText = String.Empty : keyText = Nothing
             Else
-                eNewStr = EncryptString(oldStr.ToString(), mPassword.ToString())
-                eNewStr = EncryptString(eNewStr.ToString(), CreateIGP(mPassword.ToString()).ToString)
+                encrypted = EncryptString(sText, mPassword)
+                encrypted = EncryptString(encrypted.ToString(), CreateIGP(mPassword).ToString)
             End If
-            oldStr = String.Empty : oldStr = Nothing
-            Return eNewStr.ToString()
+            Return encrypted.ToString()
         Catch ex As System.Exception
             If Me.mWriteErrorsToApplicationEventLog = True Then WriteToEventLog("Text2Encrypt:" + ex.Message.ToString(), "Ivy", EventLogEntryType.Error)
             Me.ErrorCode = ex.Message.ToString()
@@ -190,18 +188,18 @@ Public Class IvyEn
                 Me.ErrorCode = "Null value for property PasswordKey. You must provide a password"
                 Exit Function
             End If
-            Dim a As String = String.Empty
+            Dim decrypted As String = String.Empty
             If mPathToKeyFile.Length > 0 AndAlso Me.mUseKeyFile = True Then
-                Dim txt As String = ReadKeyFile(mPathToKeyFile.ToString())
-                a = DecryptString(sText.ToString(), CreateIGP(txt.ToString()).ToString)
-                a = DecryptString(a.ToString(), txt.ToString())
-                txt = String.Empty : txt = Nothing
+                Dim keyText As String = ReadKeyFile(mPathToKeyFile)
+                decrypted = DecryptString(sText, CreateIGP(keyText.ToString()).ToString)
+                decrypted = DecryptString(decrypted.ToString(), keyText.ToString())
+                keyText = String.Empty : keyText = Nothing
             Else
-                a = DecryptString(sText.ToString(), CreateIGP(mPassword.ToString()).ToString)
-                a = DecryptString(a.ToString(), mPassword.ToString())
+                decrypted = DecryptString(sText, CreateIGP(mPassword).ToString)
+                decrypted = DecryptString(decrypted.ToString(), mPassword)
             End If
             Me.mPassword = String.Empty
-            Return a.ToString()
+            Return decrypted.ToString()
         Catch ex As System.Exception
             If Me.mWriteErrorsToApplicationEventLog = True Then WriteToEventLog("Text2Decrypt:" + ex.Message.ToString(), "Ivy", EventLogEntryType.Error)
             Me.ErrorCode = ex.Message.ToString()
@@ -221,7 +219,7 @@ Public Class IvyEn
                 Exit Function
             End If
             Me.ErrorCode = "0"
-            Return StrReverse(stringtext.ToString())
+            Return StrReverse(stringtext)
         Catch ex As Exception
             If Me.mWriteErrorsToApplicationEventLog = True Then WriteToEventLog("ReverseText:" + ex.Message.ToString(), "Ivy", EventLogEntryType.Error)
             Me.ErrorCode = ex.Message.ToString()
@@ -234,11 +232,11 @@ Public Class IvyEn
     ''' <returns> string that may be used as a passkey</returns>
     Private Function ReadKeyFile(ByVal PathToKeyFile As String) As String
         Try
-            If System.IO.File.Exists(PathToKeyFile.ToString()) Then
-                Dim klFile As New System.IO.StreamReader(PathToKeyFile.ToString())
-                ReadKeyFile = klFile.ReadToEnd().ToString()
-                klFile.Close()
-                klFile = Nothing
+            If System.IO.File.Exists(PathToKeyFile) Then
+                Dim keyFile As New System.IO.StreamReader(PathToKeyFile)
+                ReadKeyFile = keyFile.ReadToEnd()
+                keyFile.Close()
+                keyFile = Nothing
             Else
                 Me.ErrorCode = "Key File not found"
                 If Me.mWriteErrorsToApplicationEventLog = True Then WriteToEventLog("ReadKeyFile:Key File not found", "Ivy", EventLogEntryType.Error)
@@ -257,7 +255,7 @@ Public Class IvyEn
     Public Function MakeGUID() As String
         Try
             Me.ErrorCode = "0"
-            Return CType("{" + Guid.NewGuid.ToString() + "}".ToString(), String)
+            Return "{" + Guid.NewGuid.ToString() + "}"
         Catch ex As Exception
             If Me.mWriteErrorsToApplicationEventLog = True Then WriteToEventLog("Embed Code Injection L1:" + ex.Message.ToString(), "Ivy", EventLogEntryType.Error)
             Me.ErrorCode = ex.Message.ToString()
@@ -275,26 +273,26 @@ Public Class IvyEn
             Exit Function
         End If
         Try
-            Dim low As String = String.Empty
-            Dim tmpByte As Byte() = New Byte(4096) {}
-            Dim IPGtmp As String = String.Empty
-            Dim rngP As New Security.Cryptography.RNGCryptoServiceProvider
-            rngP.GetBytes(tmpByte)
-            low = CType(System.Convert.ToBase64String(tmpByte), String).ToString()
-            Dim e As Integer = IGPlength
+            Dim randomText As String = String.Empty
+            Dim randomBytes As Byte() = New Byte(4096) {}
+            Dim password As String = String.Empty
+            Dim rng As New Security.Cryptography.RNGCryptoServiceProvider
+            rng.GetBytes(randomBytes)
+            randomText = System.Convert.ToBase64String(randomBytes)
+            Dim remaining As Integer = IGPlength
             Dim x As Integer = CType(Int((4096 * Rnd()) + 1), Integer)
-            While e <> 0
+            While remaining <> 0
                 If x <= 1 Then x = 2
-                IPGtmp += Mid(low, x - 1, 1).ToString()
+                password += Mid(randomText, x - 1, 1)
                 x = CType(Int((4096 * Rnd()) + 1), Integer)
-                e -= 1
+                remaining -= 1
             End While
-            Array.Clear(tmpByte, 0, 0)
-            tmpByte = Nothing
-            low = String.Empty
-            Dim gp As String = Left(IPGtmp.ToString(), IGPlength)
-            IPGtmp = String.Empty
-            Return gp
+            Array.Clear(randomBytes, 0, 0)
+            randomBytes = Nothing
+            randomText = String.Empty
+            Dim result As String = Left(password, IGPlength)
+            password = String.Empty
+            Return result
         Catch ex As Exception
             If Me.mWriteErrorsToApplicationEventLog = True Then WriteToEventLog("GenerateRandomPassword:" + ex.Message.ToString(), "Ivy", EventLogEntryType.Error)
             Me.ErrorCode = ex.Message.ToString()
@@ -314,28 +312,28 @@ Public Class IvyEn
             Exit Function
         End If
         Try
-            Dim low As String = String.Empty
-            Dim tmpByte As Byte() = New Byte(4096) {}
-            Dim IPGtmp As String = String.Empty
-            Dim rngP As New Security.Cryptography.RNGCryptoServiceProvider
-            rngP.GetBytes(tmpByte)
-            low = CType(System.Convert.ToBase64String(tmpByte), String).ToString()
-            Dim e As Integer = IGPlength
+            Dim randomText As String = String.Empty
+            Dim randomBytes As Byte() = New Byte(4096) {}
+            Dim password As String = String.Empty
+            Dim rng As New Security.Cryptography.RNGCryptoServiceProvider
+            rng.GetBytes(randomBytes)
+            randomText = System.Convert.ToBase64String(randomBytes)
+            Dim remaining As Integer = IGPlength
             Dim x As Integer = CType(Int((4096 * Rnd()) + 1), Integer)
-            While e <> 0
+            While remaining <> 0
                 If x <= 1 Then x = 2
-                IPGtmp += Mid(low, x - 1, 1).ToString()
+                password += Mid(randomText, x - 1, 1)
                 x = CType(Int((4096 * Rnd()) + 1), Integer)
-                e -= 1
+                remaining -= 1
             End While
-            If zType = 1 Then IPGtmp = EncryptString(IPGtmp.ToString(), "default")
-            Array.Clear(tmpByte, 0, 0)
-            tmpByte = Nothing
-            low = String.Empty
+            If zType = 1 Then password = EncryptString(password, "default")
+            Array.Clear(randomBytes, 0, 0)
+            randomBytes = Nothing
+            randomText = String.Empty
             'an encrypted password is returned whole, so it can still be decrypted
-            Dim gp As String = If(zType = 1, IPGtmp, Left(IPGtmp.ToString(), IGPlength))
-            IPGtmp = String.Empty
-            GenerateRandomPassword = gp
+            Dim result As String = If(zType = 1, password, Left(password, IGPlength))
+            password = String.Empty
+            GenerateRandomPassword = result
         Catch ex As Exception
             If Me.mWriteErrorsToApplicationEventLog = True Then WriteToEventLog("GenerateRandomPassword:" + ex.Message.ToString(), "Ivy", EventLogEntryType.Error)
             Me.ErrorCode = ex.Message.ToString()
@@ -356,143 +354,143 @@ Public Class IvyEn
             Exit Function
         End If
         Try
-            Dim low As String = String.Empty
-            Dim tmpByte As Byte() = New Byte(4096) {}
-            Dim IPGtmp As String = String.Empty
-            Dim rngP As New Security.Cryptography.RNGCryptoServiceProvider
-            rngP.GetBytes(tmpByte)
-            low = CType(System.Convert.ToBase64String(tmpByte), String).ToString()
-            Dim e As Integer = IGPlength
+            Dim randomText As String = String.Empty
+            Dim randomBytes As Byte() = New Byte(4096) {}
+            Dim password As String = String.Empty
+            Dim rng As New Security.Cryptography.RNGCryptoServiceProvider
+            rng.GetBytes(randomBytes)
+            randomText = System.Convert.ToBase64String(randomBytes)
+            Dim remaining As Integer = IGPlength
             Dim x As Integer = CType(Int((4096 * Rnd()) + 1), Integer)
-            While e <> 0
+            While remaining <> 0
                 If x <= 1 Then x = 2
-                IPGtmp += Mid(low, x - 1, 1).ToString()
+                password += Mid(randomText, x - 1, 1)
                 x = CType(Int((4096 * Rnd()) + 1), Integer)
-                e -= 1
+                remaining -= 1
             End While
-            If zType = 1 Then IPGtmp = EncryptString(IPGtmp.ToString(), key.ToString())
-            Array.Clear(tmpByte, 0, 0)
-            tmpByte = Nothing
-            low = String.Empty
+            If zType = 1 Then password = EncryptString(password, key.ToString())
+            Array.Clear(randomBytes, 0, 0)
+            randomBytes = Nothing
+            randomText = String.Empty
             'an encrypted password is returned whole, so it can still be decrypted
-            Dim gp As String = If(zType = 1, IPGtmp, Left(IPGtmp.ToString(), IGPlength))
-            IPGtmp = String.Empty
-            GenerateRandomPassword = gp
+            Dim result As String = If(zType = 1, password, Left(password, IGPlength))
+            password = String.Empty
+            GenerateRandomPassword = result
         Catch ex As Exception
             If Me.mWriteErrorsToApplicationEventLog = True Then WriteToEventLog("GenerateRandomPassword:" + ex.Message.ToString(), "Ivy", EventLogEntryType.Error)
             Me.ErrorCode = ex.Message.ToString()
         End Try
     End Function
     ''' <remarks>Encrypts strings only... returns base64 string</remarks>
-    Private Function EncryptString(ByVal sText As String, ByVal HGP As String) As String
+    Private Function EncryptString(ByVal sText As String, ByVal key As String) As String
         Dim BytesIv() As Byte = New Byte(15) {114, 234, 11, 2, 132, 69, 11, 39, 233, 88, 255, 78, 23, 211, 22, 11}
-        Dim old() As Byte
-        Dim enc() As Byte
-        Dim HGPBytes() As Byte
-        Dim SZbuffer As Integer
-        Dim HgpLength As Integer
+        Dim cipherBytes() As Byte
+        Dim plainBytes() As Byte
+        Dim keyBytes() As Byte
+        Dim padLength As Integer
+        Dim keyLength As Integer
         Dim CryptoStream As CryptoStream
         Dim ms As MemoryStream = New MemoryStream
-        Dim cna As System.Security.Cryptography.RijndaelManaged
-        Dim YaRANdomLen As String = String.Empty
+        Dim rijndael As System.Security.Cryptography.RijndaelManaged
+        Dim padding As String = String.Empty
         Try
             Me.ErrorCode = "0"
             sText = Me.StripNullCharacters(sText).ToString()
             'Convert the String to Bytes
-            enc = System.Text.Encoding.UTF8.GetBytes(sText.ToCharArray())
-            HgpLength = HGP.Length
+            plainBytes = System.Text.Encoding.UTF8.GetBytes(sText.ToCharArray())
+            keyLength = key.Length
             sText = String.Empty
             sText = Nothing
             '------------------------------------------------------------------------------------------
             'Validates the key, so your message may be encrypted.
-            If HgpLength >= 32 Then
-                HGP = Left(HGP, 32)
+            If keyLength >= 32 Then
+                key = Left(key, 32)
             Else
                 'pads the string
-                HgpLength = HGP.Length
-                SZbuffer = 32 - HgpLength
-                If SZbuffer <= 0 Then
+                keyLength = key.Length
+                padLength = 32 - keyLength
+                If padLength <= 0 Then
                     If Me.mWriteErrorsToApplicationEventLog = True Then WriteToEventLog("EncryptString:Value can not be <=0", "IvyEN", EventLogEntryType.Error)
                     Me.ErrorCode = "EncryptString:Value can not be <=0"
                     Exit Function
                 End If
-                YaRANdomLen = StrDup(SZbuffer, "w")
-                HGP = HGP + YaRANdomLen.ToString()
+                padding = StrDup(padLength, "w")
+                key = key + padding
             End If
             'Convert the Pervious Key to Bytes
-            HGPBytes = System.Text.Encoding.ASCII.GetBytes(HGP.ToCharArray())
+            keyBytes = System.Text.Encoding.ASCII.GetBytes(key.ToCharArray())
             Try
                 'use CryptoStream & a Memory Stream to do the encryption
-                cna = New System.Security.Cryptography.RijndaelManaged
-                CryptoStream = New CryptoStream(ms, cna.CreateEncryptor(HGPBytes, BytesIv), CryptoStreamMode.Write)
-                CryptoStream.Write(enc, 0, enc.Length)
+                rijndael = New System.Security.Cryptography.RijndaelManaged
+                CryptoStream = New CryptoStream(ms, rijndael.CreateEncryptor(keyBytes, BytesIv), CryptoStreamMode.Write)
+                CryptoStream.Write(plainBytes, 0, plainBytes.Length)
                 CryptoStream.FlushFinalBlock()
                 'Get the encrypted bytes
-                old = ms.ToArray()
+                cipherBytes = ms.ToArray()
                 ms.Close()
                 CryptoStream.Close()
             Catch
                 'shit happened and it failed
             End Try
-            YaRANdomLen = String.Empty
-            YaRANdomLen = Nothing
+            padding = String.Empty
+            padding = Nothing
             '----------------------------------------------------------------------------------------------------------
-            Return CType((System.Convert.ToBase64String(old)), String).ToString()
+            Return System.Convert.ToBase64String(cipherBytes)
         Catch ex As System.Exception
             If Me.mWriteErrorsToApplicationEventLog = True Then WriteToEventLog("EncryptString:" + ex.Message.ToString(), "Ivy", EventLogEntryType.Error)
             Me.ErrorCode = ex.Message.ToString()
         Finally
             ms = Nothing
-            old = Nothing
-            enc = Nothing
+            cipherBytes = Nothing
+            plainBytes = Nothing
             BytesIv = Nothing
-            HGPBytes = Nothing
-            HGP = String.Empty
-            HGP = Nothing
+            keyBytes = Nothing
+            key = String.Empty
+            key = Nothing
         End Try
     End Function
 
     ''' <remarks>Decrypts strings only... returns string</remarks>
-    Private Function DecryptString(ByVal dText As String, ByVal HGP As String) As String
+    Private Function DecryptString(ByVal dText As String, ByVal key As String) As String
 
 
         Dim BytesIv() As Byte = New Byte(15) {114, 234, 11, 2, 132, 69, 11, 39, 233, 88, 255, 78, 23, 211, 22, 11}
-        Dim old() As Byte
-        Dim dec() As Byte
-        Dim HGPBytes() As Byte
+        Dim cipherBytes() As Byte
+        Dim plainBytes() As Byte
+        Dim keyBytes() As Byte
         Dim CryptoStream As CryptoStream
         Dim ms As MemoryStream
-        Dim cna As New System.Security.Cryptography.RijndaelManaged
-        Dim YaRANdomLen As String = String.Empty
+        Dim rijndael As New System.Security.Cryptography.RijndaelManaged
+        Dim padding As String = String.Empty
 
         Try
-            Dim lenOLDhgp As Integer = HGP.Length
-            Dim szbuffer As Integer = 32 - lenOLDhgp
-            old = Convert.FromBase64String(dText.ToString())
+            Dim keyLength As Integer = key.Length
+            Dim padLength As Integer = 32 - keyLength
+            cipherBytes = Convert.FromBase64String(dText.ToString())
             dText = String.Empty
             dText = Nothing
-            If lenOLDhgp >= 32 Then
-                HGP = Left(HGP, 32)
+            If keyLength >= 32 Then
+                key = Left(key, 32)
             Else
                 'pads the string
-                lenOLDhgp = HGP.Length
-                szbuffer = 32 - lenOLDhgp
-                If szbuffer <= 0 Then
+                keyLength = key.Length
+                padLength = 32 - keyLength
+                If padLength <= 0 Then
                     If Me.mWriteErrorsToApplicationEventLog = True Then WriteToEventLog("DecryptString:Value can not be <=0", "IvyEN", EventLogEntryType.Error)
                     Me.ErrorCode = "DecryptString:Value can not be <=0"
                     Exit Function
                 End If
-                YaRANdomLen = StrDup(szbuffer, "w")
-                HGP = HGP + YaRANdomLen.ToString()
+                padding = StrDup(padLength, "w")
+                key = key + padding
             End If
             'Convert the Pervious Key to Bytes
-            HGPBytes = System.Text.Encoding.ASCII.GetBytes(HGP.ToCharArray())
-            dec = New Byte(old.Length) {}
+            keyBytes = System.Text.Encoding.ASCII.GetBytes(key.ToCharArray())
+            plainBytes = New Byte(cipherBytes.Length) {}
             Try
                 'use CryptoStream & a Memory Stream to do the decryption
-                ms = New MemoryStream(old)
-                CryptoStream = New CryptoStream(ms, cna.CreateDecryptor(HGPBytes, BytesIv), CryptoStreamMode.Read)
-                CryptoStream.Read(dec, 0, dec.Length)
+                ms = New MemoryStream(cipherBytes)
+                CryptoStream = New CryptoStream(ms, rijndael.CreateDecryptor(keyBytes, BytesIv), CryptoStreamMode.Read)
+                CryptoStream.Read(plainBytes, 0, plainBytes.Length)
 
                 ms.Close()
                 CryptoStream.Close()
@@ -502,20 +500,20 @@ Public Class IvyEn
                 Throw
             End Try
             '----------------------------------------------------------------------------------------------------------
-            YaRANdomLen = String.Empty
-            YaRANdomLen = Nothing
-            Return CType(Me.StripNullCharacters(System.Text.Encoding.UTF8.GetString(dec)), String)
+            padding = String.Empty
+            padding = Nothing
+            Return Me.StripNullCharacters(System.Text.Encoding.UTF8.GetString(plainBytes))
         Catch ex As System.Exception
             If Me.mWriteErrorsToApplicationEventLog = True Then WriteToEventLog("DecryptString: " + ex.Message.ToString(), "Ivy", EventLogEntryType.Warning)
             Me.ErrorCode = ex.Message.ToString()
         Finally
-            cna = Nothing
-            old = Nothing
-            dec = Nothing
+            rijndael = Nothing
+            cipherBytes = Nothing
+            plainBytes = Nothing
             BytesIv = Nothing
-            HGPBytes = Nothing
-            HGP = String.Empty
-            HGP = Nothing
+            keyBytes = Nothing
+            key = String.Empty
+            key = Nothing
         End Try
     End Function
     ''' <summary>
@@ -530,10 +528,10 @@ Public Class IvyEn
             Me.ErrorCode = "0"
             strWork = vstrStringWithNulls.ToString()
             Do While intLocation > 0
-                intLocation = InStr(intLocation, strWork.ToString(), Chr(0))    'Find the position of the first null
+                intLocation = InStr(intLocation, strWork, Chr(0))    'Find the position of the first null
                 If intLocation > 0 Then
                     'Found one, remove it
-                    strWork = Left$(strWork.ToString(), (intLocation - 1)) & Right$(strWork.ToString(), (strWork.Length - intLocation))
+                    strWork = Left$(strWork, (intLocation - 1)) & Right$(strWork, (strWork.Length - intLocation))
                 End If
                 'Ensure that the end piece does not have a bad char
                 If intLocation > strWork.Length Then
@@ -541,7 +539,7 @@ Public Class IvyEn
                 End If
             Loop
             '-----------------------------------------------------------------------------------------------------------------
-            Return strWork.ToString()
+            Return strWork
         Catch ex As System.Exception
             If Me.mWriteErrorsToApplicationEventLog = True Then WriteToEventLog("Remove Nulls:" + ex.Message.ToString(), "Ivy", EventLogEntryType.Error)
             Me.ErrorCode = ex.Message.ToString()
