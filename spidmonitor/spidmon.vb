@@ -178,9 +178,9 @@ Public Class spidmon
             cnnx.Open()
         Catch ex As SqlException
 
-            mError = (ex.Message.ToString())
+            mError = ex.Message
             'Write to Event Log
-            WriteToEventLog(CType(19, String) & "~" & "spidmonitor-1-new:" & ex.Message.ToString(), "Odessa", EventLogEntryType.Error)
+            WriteToEventLog("19~spidmonitor-1-new:" & ex.Message, "Odessa", EventLogEntryType.Error)
 
         Finally
             caller.IsBackground = callerIsBackground
@@ -228,9 +228,9 @@ Public Class spidmon
 
             ' On failure the function returns Nothing; mError keeps the last message and is never
             ' cleared by a later success.
-            mError = (ex.Message.ToString())
+            mError = ex.Message
             'Write to Event Log
-            WriteToEventLog(CType(20, String) & "~" & "spidmonitor-1-GetDataSet:" & ex.Message.ToString(), "Odessa", EventLogEntryType.Error)
+            WriteToEventLog("20~spidmonitor-1-GetDataSet:" & ex.Message, "Odessa", EventLogEntryType.Error)
 
         End Try
     End Function
