@@ -33,7 +33,6 @@ Public Class SQLDSx
     Private mNT As Boolean = False
     Private mWriteErrorsToApplicationEventLog As Boolean = False
     Private mError As String = String.Empty
-    Private m As MethodInfo
 
 #Region "ErrHandler/LogRoutine"
     ''' <summary>
@@ -42,9 +41,6 @@ Public Class SQLDSx
     ''' box; all other codes do.
     ''' </summary>
     Friend Sub ErrHandler(ByVal errornum As Integer, ByVal errString As String, ByVal fromWhere As String, ByVal pathToErrFile As String)
-        If errornum = 0 Then
-            errornum = 0
-        End If
         ' Missing text is replaced so the message always has its labels filled.
         If errString = Nothing Then
             errString = "none"
@@ -61,8 +57,8 @@ Public Class SQLDSx
                     & "Routine:" & fromWhere & vbCrLf
                 ' fromWhere is prepended and also appears in the "Routine:" line, so the event
                 ' entry names the routine twice.
-                WriteToEventLog(fromWhere.ToString & sErr, appname.ToString, EventLogEntryType.Error)
-                WriteToErrorLog(sErr.ToString, pathToErrFile.ToString)
+                WriteToEventLog(fromWhere & sErr, appname, EventLogEntryType.Error)
+                WriteToErrorLog(sErr, pathToErrFile.ToString)
             Case Is = 7743
                 sErr = "Error Number:" & errornum & vbCrLf _
                     & "Error Description:" & errString & vbCrLf _
@@ -70,8 +66,8 @@ Public Class SQLDSx
                 ' MsgBox is modal. The call blocks until a user closes it, so a session
                 ' without a desktop stalls here.
                 MsgBox(sErr, MsgBoxStyle.Exclamation, "Error in:" & fromWhere)
-                WriteToEventLog(fromWhere.ToString & sErr, appname.ToString, EventLogEntryType.Error)
-                WriteToErrorLog(sErr.ToString, pathToErrFile.ToString)
+                WriteToEventLog(fromWhere & sErr, appname, EventLogEntryType.Error)
+                WriteToErrorLog(sErr, pathToErrFile.ToString)
             Case Is = -2147200239
                 ' This message box is shown before the text is built. The logged text still
                 ' carries the original description.
@@ -79,21 +75,21 @@ Public Class SQLDSx
                 sErr = "ErrNum:" & errornum & vbCrLf _
                & "Description:" & errString & vbCrLf _
                & "Routine:" & fromWhere & vbCrLf
-                WriteToEventLog(fromWhere.ToString & sErr, appname.ToString, EventLogEntryType.Error)
-                WriteToErrorLog(sErr.ToString, pathToErrFile.ToString)
+                WriteToEventLog(fromWhere & sErr, appname, EventLogEntryType.Error)
+                WriteToErrorLog(sErr, pathToErrFile.ToString)
             Case Is = 91
                 sErr = "ErrNum:" & errornum & vbCrLf _
                     & "Description:" & errString & vbCrLf _
                     & "Routine:" & fromWhere & vbCrLf
-                WriteToEventLog(fromWhere.ToString & sErr, appname.ToString, EventLogEntryType.Error)
-                WriteToErrorLog(sErr.ToString, pathToErrFile.ToString)
+                WriteToEventLog(fromWhere & sErr, appname, EventLogEntryType.Error)
+                WriteToErrorLog(sErr, pathToErrFile.ToString)
             Case Is = 5 'Invalid procedure call or argument
                 sErr = "Error Number:" & errornum & vbCrLf _
                    & "Error Description:" & errString & vbCrLf _
                    & "Routine:" & fromWhere & vbCrLf
                 MsgBox(sErr, MsgBoxStyle.Critical, "Error in:" & fromWhere)
-                WriteToEventLog(fromWhere.ToString & sErr, appname.ToString, EventLogEntryType.Error)
-                WriteToErrorLog(sErr.ToString, pathToErrFile.ToString)
+                WriteToEventLog(fromWhere & sErr, appname, EventLogEntryType.Error)
+                WriteToErrorLog(sErr, pathToErrFile.ToString)
             Case Is = 3743 'trusted not set on server
                 sErr = "Error Number:" & errornum & vbCrLf _
                    & "Error Description:" & errString & vbCrLf _
@@ -101,8 +97,8 @@ Public Class SQLDSx
                    & "Routine:" & fromWhere & vbCrLf
                 MsgBox(sErr, MsgBoxStyle.Critical, "Connection Error!")
 
-                WriteToEventLog(fromWhere.ToString & sErr, appname.ToString, EventLogEntryType.Error)
-                WriteToErrorLog(sErr.ToString, pathToErrFile.ToString)
+                WriteToEventLog(fromWhere & sErr, appname, EventLogEntryType.Error)
+                WriteToErrorLog(sErr, pathToErrFile.ToString)
             Case Is = 11
                 'An error occurred while establishing a connection to the server.
                 'When connecting to SQL Server 2005, this failure may be caused
@@ -115,21 +111,21 @@ Public Class SQLDSx
                    & "Routine:" & fromWhere & vbCrLf
                 MsgBox(sErr, MsgBoxStyle.Critical, "Connection Error!")
 
-                WriteToEventLog(fromWhere.ToString & sErr, appname.ToString, EventLogEntryType.Error)
-                WriteToErrorLog(sErr.ToString, pathToErrFile.ToString)
+                WriteToEventLog(fromWhere & sErr, appname, EventLogEntryType.Error)
+                WriteToErrorLog(sErr, pathToErrFile.ToString)
             Case Is = 9
                 sErr = "ErrNum:" & errornum & vbCrLf _
                                               & "Description:" & errString & vbCrLf _
                                               & "Routine:" & fromWhere & vbCrLf
-                WriteToEventLog(fromWhere.ToString & sErr, appname.ToString, EventLogEntryType.Error)
-                WriteToErrorLog(sErr.ToString, pathToErrFile.ToString)
+                WriteToEventLog(fromWhere & sErr, appname, EventLogEntryType.Error)
+                WriteToErrorLog(sErr, pathToErrFile.ToString)
             Case 1961
                 sErr = "Error Number:" & errornum & vbCrLf _
                        & "Error Description:Unable to Connect to SQL Server" & vbCrLf _
                        & "Routine:" & fromWhere & vbCrLf
                 MsgBox(sErr, MsgBoxStyle.Exclamation, "Error in:" & fromWhere)
-                WriteToEventLog(fromWhere.ToString & sErr, appname.ToString, EventLogEntryType.Error)
-                WriteToErrorLog(sErr.ToString, pathToErrFile.ToString)
+                WriteToEventLog(fromWhere & sErr, appname, EventLogEntryType.Error)
+                WriteToErrorLog(sErr, pathToErrFile.ToString)
             Case 515
                 sErr = "Error Number:" & errornum & vbCrLf _
                                        & "Error Description:Database has a null value for the dbowner." & vbCrLf _
@@ -138,30 +134,30 @@ Public Class SQLDSx
                 ' returns.
                 MsgBox(sErr & vbCrLf & "This may be caused by a restored Database. Window will now close.", MsgBoxStyle.Exclamation, "Message: Null Value Error")
 
-                WriteToEventLog(fromWhere.ToString & sErr, appname.ToString, EventLogEntryType.Error)
-                WriteToErrorLog(sErr.ToString, pathToErrFile.ToString)
+                WriteToEventLog(fromWhere & sErr, appname, EventLogEntryType.Error)
+                WriteToErrorLog(sErr, pathToErrFile.ToString)
             Case 2812
                 sErr = "Error Number:" & errornum & vbCrLf _
                        & "Error Description:Database Object not Found" & vbCrLf _
                        & "Routine:" & fromWhere & vbCrLf
                 MsgBox(sErr, MsgBoxStyle.Critical, "Error in:" & fromWhere)
 
-                WriteToEventLog(fromWhere.ToString & sErr, appname.ToString, EventLogEntryType.Error)
-                WriteToErrorLog(sErr.ToString, pathToErrFile.ToString)
+                WriteToEventLog(fromWhere & sErr, appname, EventLogEntryType.Error)
+                WriteToErrorLog(sErr, pathToErrFile.ToString)
             Case 4060 'cannot open db specified in connection string
                 sErr = "Error Number:" & errornum & vbCrLf _
                     & "Error Description: Data Object not Found" & vbCrLf _
                     & "Routine:" & fromWhere & vbCrLf
 
-                WriteToEventLog(fromWhere.ToString & sErr, appname.ToString, EventLogEntryType.Error)
-                WriteToErrorLog(sErr.ToString, pathToErrFile.ToString)
+                WriteToEventLog(fromWhere & sErr, appname, EventLogEntryType.Error)
+                WriteToErrorLog(sErr, pathToErrFile.ToString)
             Case Else
                 sErr = "ErrNum:" & errornum & vbCrLf _
                     & "Description:" & errString & vbCrLf _
                     & "Routine:" & fromWhere
                 MsgBox(sErr, MsgBoxStyle.Exclamation, "Error in:" & fromWhere)
-                WriteToEventLog(fromWhere.ToString & sErr, appname.ToString, EventLogEntryType.Error)
-                WriteToErrorLog(sErr.ToString, pathToErrFile.ToString)
+                WriteToEventLog(fromWhere & sErr, appname, EventLogEntryType.Error)
+                WriteToErrorLog(sErr, pathToErrFile.ToString)
         End Select
     End Sub
     ''' <summary>
@@ -424,14 +420,12 @@ Public Class SQLDSx
             End If
 
             Dim adp As New SqlDataAdapter
-            Dim cmd As New SqlCommand 'do not remove.. we kill this cmd below..  used just to set timeout for adapeter.. debug this and you will see why
 
             Dim iCmd As New SqlCommand(Qstr)   'do not use the iConn connection to force user of timeout property!
 
             ' CType throws InvalidCastException for non-numeric text such as "abc", and the
             ' last Catch handles it. A value of "30" gives 30 seconds for both connecting and
             ' running. "0" removes the limit, and a negative value makes the assignment throw.
-            cmd.CommandTimeout = CType(timeout, Integer)  'this is not used else where and  needed to clean up global query timeout property and prop get issues.
             iCmd.CommandTimeout = CType(timeout, Integer) 'this is what sets the time
             adp.SelectCommand = iCmd
 
@@ -448,10 +442,6 @@ Public Class SQLDSx
             adp.Dispose()
             If Not adp Is Nothing Then
                 adp = Nothing
-            End If
-            cmd.Dispose()
-            If Not cmd Is Nothing Then
-                cmd = Nothing
             End If
             iConn.Close()
             iConn.Dispose()
@@ -549,11 +539,9 @@ Public Class SQLDSx
             End If
 
             Dim adp As New SqlDataAdapter
-            Dim cmd As New SqlCommand 'do not remove.. we kill this cmd below..  used just to set timeout for adapeter.. debug this and you will see why
 
             Dim iCmd As New SqlCommand(Qstr)   'do not use the iConn connection to force user of timeout property!
 
-            cmd.CommandTimeout = 15  'this is not used else where and  needed to clean up global query timeout property and prop get issues.
             iCmd.CommandTimeout = 15 'this is what sets the time
             adp.SelectCommand = iCmd
 
@@ -563,10 +551,6 @@ Public Class SQLDSx
             adp.Dispose()
             If Not adp Is Nothing Then
                 adp = Nothing
-            End If
-            cmd.Dispose()
-            If Not cmd Is Nothing Then
-                cmd = Nothing
             End If
             iConn.Close()
             iConn.Dispose()
