@@ -1261,7 +1261,7 @@ Module Common
     Private errorLogFailing As Boolean
 
     REM Passwords
-    Private mModLevel As String = "YOUR_PASSWORD_KEY"
+    Private mPasswordKey As String = "YOUR_PASSWORD_KEY"
     Friend Function DecryptPwd(ByVal en As String) As String
 
         Dim oIvyEn As IvyEN.IvyEncrypt.IvyEn
@@ -1271,7 +1271,7 @@ Module Common
             End If
 
             oIvyEn = New IvyEN.IvyEncrypt.IvyEn
-            oIvyEn.PasswordKey = mModLevel.ToString()
+            oIvyEn.PasswordKey = mPasswordKey
             DecryptPwd = Trim(oIvyEn.Text2Decrypt(en.ToString()))
             oIvyEn.Dispose()
             oIvyEn = Nothing
@@ -1285,7 +1285,7 @@ Module Common
 
         Try
             Dim oIvyEn As New IvyEN.IvyEncrypt.IvyEn
-            oIvyEn.PasswordKey = mModLevel.ToString()
+            oIvyEn.PasswordKey = mPasswordKey
             EncryptPwd = Trim(oIvyEn.Text2Encrypt(plain.ToString()))
             oIvyEn.Dispose()
             oIvyEn = Nothing
@@ -1456,14 +1456,14 @@ Module Common
             Exit Function
 
 
-        Catch odbc As SqlClient.SqlException
+        Catch sqlEx As SqlClient.SqlException
             ErrCode = 198
 
-            Select Case odbc.Number
+            Select Case sqlEx.Number
                 Case 170, 911 'SYNTAX Error, can't open database
-                    MsgBox(odbc.Message, MsgBoxStyle.Critical, "Script Error")
+                    MsgBox(sqlEx.Message, MsgBoxStyle.Critical, "Script Error")
                     ErrCode = 170
-                    ErrHandler(odbc.Number, odbc.Message, System.Reflection.MethodInfo.GetCurrentMethod.Name.ToString & ":QueryString")
+                    ErrHandler(sqlEx.Number, sqlEx.Message, System.Reflection.MethodInfo.GetCurrentMethod.Name.ToString & ":QueryString")
                     Exit Function
 
                 Case 446
@@ -1471,22 +1471,22 @@ Module Common
                     REM that they actually resolve this`
 
                     If err446 = False Then
-                        ErrHandler(odbc.Number, "This is a known Bug that FensaRel is aware of. We are currently working on it." & vbCrLf & "Object dependencies will not be shown due to this bug." & vbCrLf & vbCrLf & odbc.Message, System.Reflection.MethodInfo.GetCurrentMethod.Name.ToString & ":QueryString")
+                        ErrHandler(sqlEx.Number, "This is a known Bug that FensaRel is aware of. We are currently working on it." & vbCrLf & "Object dependencies will not be shown due to this bug." & vbCrLf & vbCrLf & sqlEx.Message, System.Reflection.MethodInfo.GetCurrentMethod.Name.ToString & ":QueryString")
                         err446 = True
                     End If
 
                 Case 18456
                     ErrCode = 170
-                    ErrHandler(odbc.Number, "Login Wrong. Could be incorrect password or login is not valid. The password may have been changed since the last time you used Odessa.", System.Reflection.MethodInfo.GetCurrentMethod.Name.ToString & ":QueryString")
+                    ErrHandler(sqlEx.Number, "Login Wrong. Could be incorrect password or login is not valid. The password may have been changed since the last time you used Odessa.", System.Reflection.MethodInfo.GetCurrentMethod.Name.ToString & ":QueryString")
 
                     Exit Function
 
                 Case 15009 'Object is not owned by dbo
-                    ErrHandler(odbc.Number, "Object is not owned by dbo. Unable to process request.", System.Reflection.MethodInfo.GetCurrentMethod.Name.ToString & ":QueryString")
+                    ErrHandler(sqlEx.Number, "Object is not owned by dbo. Unable to process request.", System.Reflection.MethodInfo.GetCurrentMethod.Name.ToString & ":QueryString")
 
                 Case Else
                     ErrCode = 170
-                    ErrHandler(odbc.Number, odbc.Message, System.Reflection.MethodInfo.GetCurrentMethod.Name.ToString & ":QueryString")
+                    ErrHandler(sqlEx.Number, sqlEx.Message, System.Reflection.MethodInfo.GetCurrentMethod.Name.ToString & ":QueryString")
                     Exit Function
 
             End Select

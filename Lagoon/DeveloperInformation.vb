@@ -52,10 +52,7 @@ Public Class DeveloperInformation : Inherits Attribute
     End Property
     ReadOnly Property ProcedureTested() As Boolean
         Get
-            ' Assigning to the property name sets its return value; the result equals
-            ' returning the field directly.
-            ProcedureTested = m_ProcedureTested
-            Return ProcedureTested
+            Return m_ProcedureTested
         End Get
     End Property
     ReadOnly Property ProcedureStatus() As String

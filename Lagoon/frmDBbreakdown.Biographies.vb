@@ -4,10 +4,6 @@ Partial Public Class frmDBbreakdown
     Inherits System.Windows.Forms.Form
 
 
-#Region "COMPONENTS"
-
-#End Region
-
     Private Sub btnGenerateRpt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGenerateRpt.Click
 
 

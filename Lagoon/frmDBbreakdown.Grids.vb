@@ -9,10 +9,6 @@ Partial Public Class frmDBbreakdown
 
     Inherits System.Windows.Forms.Form
 
-#Region " Windows Form Designer generated code "
-	
-#End Region
-
     ''' <summary>
     ''' Lays out every control from the form's current size. All sizes derive from TabControl1, so
     ''' it is sized first. Example: an 800 x 600 form gives a 780 x 555 tab control and 760 x 510
@@ -191,8 +187,8 @@ Partial Public Class frmDBbreakdown
                     ' The file name is always sQName plus ".htm". Every grid saved while sQName is
                     ' unchanged goes to the same file name.
                     SaveDataGridToHTML.SaveDataGridContentsToHTML(dg, _
-                              CStr(sQName & ".htm"), _
-                              CStr(sSRX & " - " & dbname & message.ToString), "dataobject")
+                              sQName & ".htm", _
+                              sSRX & " - " & dbname & message, "dataobject")
                 End With
             End If
         Catch ex As Exception

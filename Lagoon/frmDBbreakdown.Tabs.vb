@@ -12,10 +12,6 @@ Partial Public Class frmDBbreakdown
     Inherits System.Windows.Forms.Form
 
 
-#Region " Variables "
-
-#End Region
-
     ''' <summary>
     ''' CheckedChanged fires on both the button being cleared and the one being set. The Checked
     ''' test makes only the newly selected button reload the list.
@@ -50,7 +46,7 @@ Partial Public Class frmDBbreakdown
             ' error number is passed on to ErrHandler, together with this method's name.
             If Err.Number <> 0 Then
                 ErrHandler(Err.Number, Err.Description, _
-                          CType(System.Reflection.MethodBase.GetCurrentMethod(), System.Reflection.MemberInfo).Name.ToString)
+                          System.Reflection.MethodBase.GetCurrentMethod().Name)
             End If
         End Try
     End Sub
@@ -80,7 +76,7 @@ Partial Public Class frmDBbreakdown
         Catch ex As Exception
             If Err.Number <> 0 Then
                 ErrHandler(Err.Number, Err.Description, _
-                          CType(System.Reflection.MethodBase.GetCurrentMethod(), System.Reflection.MemberInfo).Name.ToString)
+                          System.Reflection.MethodBase.GetCurrentMethod().Name)
             End If
         End Try
     End Sub
@@ -117,7 +113,7 @@ Partial Public Class frmDBbreakdown
         Catch ex As Exception
             If Err.Number <> 0 Then
                 ErrHandler(Err.Number, Err.Description, _
-                          CType(System.Reflection.MethodBase.GetCurrentMethod(), System.Reflection.MemberInfo).Name.ToString)
+                          System.Reflection.MethodBase.GetCurrentMethod().Name)
             End If
         End Try
     End Sub
@@ -153,7 +149,7 @@ Partial Public Class frmDBbreakdown
         Catch ex As Exception
             If Err.Number <> 0 Then
                 ErrHandler(Err.Number, Err.Description, _
-                          CType(System.Reflection.MethodBase.GetCurrentMethod(), System.Reflection.MemberInfo).Name.ToString)
+                          System.Reflection.MethodBase.GetCurrentMethod().Name)
             End If
         End Try
     End Sub
@@ -188,7 +184,7 @@ Partial Public Class frmDBbreakdown
         Catch ex As Exception
             If Err.Number <> 0 Then
                 ErrHandler(Err.Number, Err.Description, _
-                          CType(System.Reflection.MethodBase.GetCurrentMethod(), System.Reflection.MemberInfo).Name.ToString)
+                          System.Reflection.MethodBase.GetCurrentMethod().Name)
             End If
         End Try
     End Sub
@@ -211,7 +207,7 @@ Partial Public Class frmDBbreakdown
         Catch ex As Exception
             If Err.Number <> 0 Then
                 ErrHandler(Err.Number, Err.Description, _
-                          CType(System.Reflection.MethodBase.GetCurrentMethod(), System.Reflection.MemberInfo).Name.ToString)
+                          System.Reflection.MethodBase.GetCurrentMethod().Name)
             End If
         End Try
 
@@ -236,7 +232,7 @@ Partial Public Class frmDBbreakdown
         Catch ex As Exception
             If Err.Number <> 0 Then
                 ErrHandler(Err.Number, Err.Description, _
-                          CType(System.Reflection.MethodBase.GetCurrentMethod(), System.Reflection.MemberInfo).Name.ToString)
+                          System.Reflection.MethodBase.GetCurrentMethod().Name)
             End If
         End Try
     End Sub
@@ -265,7 +261,7 @@ Partial Public Class frmDBbreakdown
         Catch ex As Exception
             If Err.Number <> 0 Then
                 ErrHandler(Err.Number, Err.Description, _
-                           CType(System.Reflection.MethodBase.GetCurrentMethod(), System.Reflection.MemberInfo).Name.ToString)
+                           System.Reflection.MethodBase.GetCurrentMethod().Name)
             End If
         End Try
     End Sub
@@ -326,7 +322,7 @@ Partial Public Class frmDBbreakdown
         Catch ex As Exception
             If Err.Number <> 0 Then
                 ErrHandler(Err.Number, Err.Description, _
-                          CType(System.Reflection.MethodBase.GetCurrentMethod(), System.Reflection.MemberInfo).Name.ToString)
+                          System.Reflection.MethodBase.GetCurrentMethod().Name)
             End If
         End Try
     End Sub
@@ -353,7 +349,7 @@ Partial Public Class frmDBbreakdown
         Catch ex As Exception
             If Err.Number <> 0 Then
                 ErrHandler(Err.Number, Err.Description, _
-                          CType(System.Reflection.MethodBase.GetCurrentMethod(), System.Reflection.MemberInfo).Name.ToString)
+                          System.Reflection.MethodBase.GetCurrentMethod().Name)
             End If
         End Try
     End Sub
@@ -476,7 +472,7 @@ Partial Public Class frmDBbreakdown
         Catch ex As Exception
             If Err.Number <> 0 Then
                 ErrHandler(Err.Number, Err.Description, _
-                          CType(System.Reflection.MethodBase.GetCurrentMethod(), System.Reflection.MemberInfo).Name.ToString)
+                          System.Reflection.MethodBase.GetCurrentMethod().Name)
             End If
         End Try
     End Sub
@@ -491,9 +487,4 @@ Partial Public Class frmDBbreakdown
 
         End Try
     End Sub
-
-#Region " Windows Form Designer generated code "
-
-#End Region
-
 End Class

@@ -11,7 +11,6 @@ Imports System.IO
 
 Friend Module SaveDataGridToHTML
 
-    Dim xclrHeaderColor As System.Drawing.ColorTranslator
     Dim reportHeaderColor As String = System.Drawing.ColorTranslator.ToHtml(System.Drawing.Color.LightGray)
     Dim sBuilder As New System.Text.StringBuilder()
 
@@ -179,15 +178,13 @@ Friend Module SaveDataGridToHTML
                 sBuilder.Append("<tr>")
                 For Each myColumn In objData.Tables(0).Columns
                     tmpString = String.Empty
-                    tmpString = CStr(myrow(myColumn).ToString)
+                    tmpString = myrow(myColumn).ToString
                     If Len(tmpString) = 0 Then
                         ' Empty cells, including DBNull values whose text is empty, show "_" so no
                         ' cell is blank.
                         tmpString = "_"
-                    Else
-                        tmpString = CStr(tmpString)
                     End If
-                    sBuilder.Append("<td vAlign=top align=left><font size=2 face=Arial, Helvetica, sans-serif>" & System.Net.WebUtility.HtmlEncode(CStr(tmpString)) & "</font></td>")
+                    sBuilder.Append("<td vAlign=top align=left><font size=2 face=Arial, Helvetica, sans-serif>" & System.Net.WebUtility.HtmlEncode(tmpString) & "</font></td>")
                 Next
                 sBuilder.Append("</tr>")
             Next

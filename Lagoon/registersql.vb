@@ -34,12 +34,12 @@ Public Class registersql
         srv = Replace(srv, "\", "@")
         Dim infoResults As Boolean
         Dim infostr As String
-        Dim lpath As String = CStr(sAppPAth & "/c7f/lconfig_") & CStr(srv & ".c7f")
-        Dim ppath As String = CStr(sAppPAth & "/c7f/pconfig_") & CStr(srv & ".c7f")
+        Dim lpath As String = sAppPAth & "/c7f/lconfig_" & srv & ".c7f"
+        Dim ppath As String = sAppPAth & "/c7f/pconfig_" & srv & ".c7f"
 
-        Dim sr As StreamWriter
+        Dim swExisting As StreamWriter
         Dim sw As StreamWriter
-        Dim sr1 As StreamWriter
+        Dim sw1Existing As StreamWriter
         Dim sw1 As StreamWriter
         Dim sTmp As String = EncryptPwd(pwd)
         ' nt arrives as CheckState.ToString, so "Checked" and "Unchecked" become "True" and
@@ -53,7 +53,7 @@ Public Class registersql
         End Select
         ' The fields are joined by "~" and read back by splitting on "~", so field 2 must stay the
         ' auth flag and the login must not contain "~".
-        infostr = CStr(srv & "~" & login & "~" & nt)
+        infostr = srv & "~" & login & "~" & nt
         infoResults = File.Exists(lpath.ToString)
         If infoResults = False Then
             sw = File.CreateText(lpath)
@@ -61,10 +61,10 @@ Public Class registersql
             sw.Close()
         Else
             ' This StreamWriter overload overwrites the file, so each file holds one line.
-            sr = New StreamWriter(lpath)
-            sr.WriteLine(infostr)
-            sr.Close()
-            sr = Nothing
+            swExisting = New StreamWriter(lpath)
+            swExisting.WriteLine(infostr)
+            swExisting.Close()
+            swExisting = Nothing
         End If
         ' The password file is written only when nt is "false" (any case), i.e. a SQL login. For a
         ' Windows login any existing pconfig file is left as it was.
@@ -76,26 +76,26 @@ Public Class registersql
             sw1.WriteLine(sTmp)
             sw1.Close()
         Else
-            sr1 = New StreamWriter(ppath)
-            sr1.WriteLine(sTmp)
-            sr1.Close()
-            sr1 = Nothing
+            sw1Existing = New StreamWriter(ppath)
+            sw1Existing.WriteLine(sTmp)
+            sw1Existing.Close()
+            sw1Existing = Nothing
         End If
     End Sub
 
 
     Private Sub SaveLoginInfoToReg()
         Try
-            Dim strmsg As DialogResult
+            Dim answer As DialogResult
             If ListBox1.Items.Count > 0 Then
                 For i = 0 To ListBox1.Items.Count - 1
                     ' The match ignores case. On Yes the old entry is removed and the new one is
                     ' added below. The loop stops because removing shifts the indices.
                     If String.Compare(ListBox1.Items(i).ToString, txtServer.Text.ToString, True, System.Globalization.CultureInfo.InvariantCulture) = 0 Then
-                        strmsg = MessageBox.Show("SQL Server already exists. Do you wish to overwrite this entry?", "SQL Server Duplicate Found", MessageBoxButtons.YesNo)
-                        If strmsg = DialogResult.No Then
+                        answer = MessageBox.Show("SQL Server already exists. Do you wish to overwrite this entry?", "SQL Server Duplicate Found", MessageBoxButtons.YesNo)
+                        If answer = DialogResult.No Then
                             Exit Sub
-                        ElseIf strmsg = DialogResult.Yes Then
+                        ElseIf answer = DialogResult.Yes Then
                             ListBox1.Items.RemoveAt(i)
                             Exit For
                         End If
@@ -107,7 +107,7 @@ Public Class registersql
                 ListBox1.Items.Add(txtServer.Text.ToString)
                 ListBox1.Refresh()
                 ' The inputs are cleared only after both files are written.
-                WriteConnectionInfo(CStr(txtServer.Text.ToString), CStr(txtUID.Text), CStr(txtPassword.Text), CStr(chkWinAuth.CheckState.ToString))
+                WriteConnectionInfo(txtServer.Text, txtUID.Text, txtPassword.Text, chkWinAuth.CheckState.ToString)
                 txtServer.Text = String.Empty
                 txtUID.Text = String.Empty
                 txtPassword.Text = String.Empty
@@ -118,7 +118,7 @@ Public Class registersql
             End If
         Catch ex As Exception
             If Err.Number <> 0 Then
-                Call ErrHandler(Err.Number, Err.Description, CStr(System.Reflection.MethodBase.GetCurrentMethod.Name))
+                Call ErrHandler(Err.Number, Err.Description, System.Reflection.MethodBase.GetCurrentMethod.Name)
             End If
         End Try
     End Sub
@@ -127,15 +127,15 @@ Public Class registersql
     ''' </summary>
     Private Sub ReadODXfile()
         Try
-            Dim strstring As String
-            Dim srstring As FileStream = New FileStream(CStr(sAppPAth & odregfilepath), FileMode.OpenOrCreate)
-            Dim stRead As StreamReader = New StreamReader(srstring)
+            Dim listText As String
+            Dim fsList As FileStream = New FileStream(sAppPAth & odregfilepath, FileMode.OpenOrCreate)
+            Dim srList As StreamReader = New StreamReader(fsList)
             Dim strArray() As String
 
-            strstring = stRead.ReadToEnd()
+            listText = srList.ReadToEnd()
 
-            If InStr(strstring, "~") <> 0 Then
-                strArray = Split(strstring, "~")
+            If InStr(listText, "~") <> 0 Then
+                strArray = Split(listText, "~")
                 For i = 0 To strArray.GetUpperBound(0)
                     ' Empty segments, such as those from "a~~b", are skipped.
                     If Len(strArray(i).ToString) > 0 Then
@@ -146,17 +146,17 @@ Public Class registersql
                 Next
             Else
                 ' With no "~" the whole file content is one server name; an empty file holds none.
-                If Len(strstring) > 0 Then ListBox1.Items.Add(strstring)
+                If Len(listText) > 0 Then ListBox1.Items.Add(listText)
             End If
-            If Not stRead Is Nothing Then
-                stRead.Close()
+            If Not srList Is Nothing Then
+                srList.Close()
             End If
-            If Not srstring Is Nothing Then
-                srstring.Close()
+            If Not fsList Is Nothing Then
+                fsList.Close()
             End If
         Catch ex As Exception
             If Err.Number <> 0 Then
-                Call ErrHandler(Err.Number, Err.Description, CStr(System.Reflection.MethodBase.GetCurrentMethod.Name))
+                Call ErrHandler(Err.Number, Err.Description, System.Reflection.MethodBase.GetCurrentMethod.Name)
             End If
         End Try
     End Sub
@@ -169,12 +169,12 @@ Public Class registersql
             HelpProvider1.SetShowHelp(Me, True)
             Me.StartPosition = FormStartPosition.CenterScreen
             ' The list is loaded only when the list file exists.
-            If File.Exists(CStr(sAppPAth & odregfilepath)) = True Then
+            If File.Exists(sAppPAth & odregfilepath) = True Then
                 ReadODXfile()
             End If
         Catch ex As Exception
             If Err.Number <> 0 Then
-                Call ErrHandler(Err.Number, Err.Description, CStr(System.Reflection.MethodBase.GetCurrentMethod.Name))
+                Call ErrHandler(Err.Number, Err.Description, System.Reflection.MethodBase.GetCurrentMethod.Name)
             End If
         End Try
     End Sub
@@ -183,35 +183,35 @@ Public Class registersql
     ''' </summary>
     Private Sub MakeODX()
         Try
-            Dim srstring As FileStream
-            Dim swstring As StreamWriter
+            Dim fsList As FileStream
+            Dim swList As StreamWriter
             ' With an empty list the old list file goes and no new one is written.
-            If File.Exists(CStr(sAppPAth & odregfilepath.ToString)) = True Then
-                FileSystem.Kill(CStr(sAppPAth & odregfilepath))
+            If File.Exists(sAppPAth & odregfilepath) = True Then
+                FileSystem.Kill(sAppPAth & odregfilepath)
             End If
             If ListBox1.Items.Count > 0 Then
-                srstring = New FileStream(CStr(sAppPAth & odregfilepath), FileMode.Create)
-                swstring = New StreamWriter(srstring)
+                fsList = New FileStream(sAppPAth & odregfilepath, FileMode.Create)
+                swList = New StreamWriter(fsList)
                 For i = 0 To ListBox1.Items.Count - 1
                     If ListBox1.Items(i).ToString <> "~" Then
                         ' Each name gets a trailing "~", e.g. "a~b~". The last character is cut
                         ' below, giving "a~b".
-                        savestring = savestring & CStr(ListBox1.Items(i).ToString & "~")
+                        savestring = savestring & ListBox1.Items(i).ToString & "~"
                     End If
                 Next
                 ' Only reached with at least one item, so the Len - 1 here is at least 0.
                 savestring = Mid(savestring, 1, Len(savestring) - 1)
-                swstring.Write(savestring)
-                If Not swstring Is Nothing Then
-                    swstring.Close()
+                swList.Write(savestring)
+                If Not swList Is Nothing Then
+                    swList.Close()
                 End If
-                If Not srstring Is Nothing Then
-                    srstring.Close()
+                If Not fsList Is Nothing Then
+                    fsList.Close()
                 End If
             End If
         Catch ex As Exception
             If Err.Number <> 0 Then
-                Call ErrHandler(Err.Number, Err.Description, CStr(System.Reflection.MethodBase.GetCurrentMethod.Name))
+                Call ErrHandler(Err.Number, Err.Description, System.Reflection.MethodBase.GetCurrentMethod.Name)
             End If
         End Try
     End Sub
@@ -219,7 +219,7 @@ Public Class registersql
     ''' <summary>
     ''' When True, the next CheckedChanged is ignored once and the flag is reset.
     ''' </summary>
-    Dim xPs As Boolean
+    Dim skipNextCheckedChanged As Boolean
     Private Sub ListBox1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListBox1.Click
         RetrieveConnInfo()
     End Sub
@@ -234,8 +234,8 @@ Public Class registersql
 
     Private Sub chkWinAuth_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkWinAuth.CheckedChanged
         Try
-            If xPs = True Then
-                xPs = False
+            If skipNextCheckedChanged = True Then
+                skipNextCheckedChanged = False
                 Exit Sub
             End If
             ' Any change of the check state, from the user or from code, clears the login and
@@ -254,7 +254,7 @@ Public Class registersql
             End If
         Catch ex As Exception
             If Err.Number <> 0 Then
-                Call ErrHandler(Err.Number, Err.Description, CStr(System.Reflection.MethodBase.GetCurrentMethod.Name))
+                Call ErrHandler(Err.Number, Err.Description, System.Reflection.MethodBase.GetCurrentMethod.Name)
             End If
         End Try
     End Sub
@@ -269,7 +269,7 @@ Public Class registersql
             Me.Close()
         Catch ex As Exception
             If Err.Number <> 0 Then
-                Call ErrHandler(Err.Number, Err.Description, CStr(System.Reflection.MethodBase.GetCurrentMethod.Name))
+                Call ErrHandler(Err.Number, Err.Description, System.Reflection.MethodBase.GetCurrentMethod.Name)
             End If
         End Try
     End Sub
@@ -329,7 +329,7 @@ Public Class registersql
             ' Each known error code resets the inputs and the check box, closes the progress form
             ' and stops without saving.
             If ErrCode = 18456 Then
-                MsgBox("Login failed for " & CStr(txtUID.Text.ToString), MsgBoxStyle.Exclamation, "Connection Error 18456")
+                MsgBox("Login failed for " & txtUID.Text, MsgBoxStyle.Exclamation, "Connection Error 18456")
                 sSRX = String.Empty
                 sUIDx = String.Empty
                 sPWDX = String.Empty
@@ -411,7 +411,7 @@ Public Class registersql
             End If
         Catch ex As SqlException
             If Err.Number <> 0 Then
-                Call ErrHandler(Err.Number, ex.ToString, CStr(System.Reflection.MethodBase.GetCurrentMethod.Name))
+                Call ErrHandler(Err.Number, ex.ToString, System.Reflection.MethodBase.GetCurrentMethod.Name)
             End If
             Exit Sub
         End Try
@@ -438,9 +438,9 @@ Public Class registersql
                     chkWinAuth.CheckState = CheckState.Unchecked
                 Case Else
             End Select
-            strSrv = Replace(CStr(strArray.GetValue(0).ToString), "@", "\")
+            strSrv = Replace(strArray.GetValue(0).ToString, "@", "\")
             txtServer.Text = strSrv
-            txtUID.Text = CStr(strArray.GetValue(1).ToString)
+            txtUID.Text = strArray.GetValue(1).ToString
             ' The password is loaded only for SQL logins, matching what WriteConnectionInfo
             ' stores.
             If chkWinAuth.CheckState = CheckState.Unchecked Then
@@ -451,7 +451,7 @@ Public Class registersql
             strArray = Nothing
         Catch ex As Exception
             If Err.Number <> 0 Then
-                Call ErrHandler(Err.Number, Err.Description, CStr(System.Reflection.MethodBase.GetCurrentMethod.Name))
+                Call ErrHandler(Err.Number, Err.Description, System.Reflection.MethodBase.GetCurrentMethod.Name)
             End If
         End Try
     End Sub
@@ -479,7 +479,7 @@ Public Class registersql
             End If
         Catch ex As Exception
             If Err.Number <> 0 Then
-                Call ErrHandler(Err.Number, Err.Description, CStr(System.Reflection.MethodBase.GetCurrentMethod.Name))
+                Call ErrHandler(Err.Number, Err.Description, System.Reflection.MethodBase.GetCurrentMethod.Name)
             End If
             Exit Sub
         End Try
