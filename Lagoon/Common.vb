@@ -20,7 +20,7 @@ Module Common
     REM Tells whether to record to HDD or Grid
     Declare Auto Function LoadLibrary Lib "kernel32.dll" Alias "LoadLibrary" (ByVal lpFileName As String) As IntPtr
 
-    Friend F1 As frmMain
+    Friend mainForm As frmMain
 
     Friend arrChildren As ArrayList
 
@@ -1539,7 +1539,7 @@ Module Common
     Friend Sub SetActiveNodeToRoot(Optional ByVal t As Boolean = False)
         Try
 
-            With F1.XTree
+            With mainForm.XTree
                 .HideSelection = False
                 .SelectedNode = .Nodes(0)
             End With

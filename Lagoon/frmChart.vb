@@ -13,8 +13,8 @@ Public Class frmChart
         ' Boundary angles in degrees. Eight boundaries give seven slices, so this array must stay
         ' one longer than the colour array. The first slice sweeps 43 degrees, and ending at 360
         ' closes the circle.
-        Dim pt() As Single = {0, 43, 79, 124, 169, 252, 331, 360}
-        Dim c() As Color = {Color.Red, _
+        Dim angles() As Single = {0, 43, 79, 124, 169, 252, 331, 360}
+        Dim colors() As Color = {Color.Red, _
         Color.LightBlue, Color.Firebrick, _
         Color.OliveDrab, Color.LawnGreen, _
         Color.SandyBrown, Color.MidnightBlue}
@@ -23,9 +23,9 @@ Public Class frmChart
         Dim rect As New Rectangle(100, 10, 300, 300)
         g.Clear(Color.White)
         With rect
-            For i = 1 To pt.GetUpperBound(0)
-                brush.Color = c(i - 1)
-                g.FillPie(brush, rect, pt(i - 1), pt(i) - pt(i - 1))
+            For i = 1 To angles.GetUpperBound(0)
+                brush.Color = colors(i - 1)
+                g.FillPie(brush, rect, angles(i - 1), angles(i) - angles(i - 1))
             Next
             g.DrawEllipse(System.Drawing.Pens.Black, rect)
         End With

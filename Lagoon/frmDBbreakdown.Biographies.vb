@@ -95,11 +95,11 @@ Partial Public Class frmDBbreakdown
         Dim fs As System.IO.FileStream
         Dim m_streamWriter As StreamWriter
         Dim tName As String
-        Dim xs As String
+        Dim objName As String
         Dim StatusForm As frmStatus
         Dim row As Integer
         Dim rc As Integer
-        Dim s As String
+        Dim shortName As String
         Dim indexPageLine As String
         Dim line As String
         Dim htmFileName As String
@@ -180,18 +180,16 @@ Partial Public Class frmDBbreakdown
                     mObject = chkBoxRpt.Items(row).ToString()
 
                     ' Checked items are expected in owner.name form, for example "sales.Orders",
-                    ' which gives owner "sales" and xs "Orders". InStr is 1-based and returns 0
+                    ' which gives owner "sales" and objName "Orders". InStr is 1-based and returns 0
                     ' when there is no dot, so a name without a dot gives Mid a length of -1 and
                     ' throws.
                     i = InStr(mObject.ToString(), ".")
-                    xs = Mid(mObject, i + 1)
+                    objName = Mid(mObject, i + 1)
                     owner = Mid(mObject, 1, i - 1)
                     ' A "dbo" owner is dropped, so "dbo.Orders" becomes page "Orders.htm". Any
                     ' other owner is kept, so "sales.Orders" becomes "sales.Orders.htm".
                     If String.Compare(owner.ToString, "dbo", True, System.Globalization.CultureInfo.CurrentUICulture) = 0 Then
-                        mObject = xs
-                    Else
-                        mObject = mObject
+                        mObject = objName
                     End If
 
                     StatusForm.Label2.Text = mObject.ToString
@@ -200,7 +198,7 @@ Partial Public Class frmDBbreakdown
                     ' The lookup is by bare name with the owner removed, and single quotes are
                     ' doubled to keep the name a valid SQL literal. If the same name exists under
                     ' two owners, both rows come back.
-                    sSQL_text = "set nocount on select xtype from dbo.sysobjects where name = '" & xs.ToString.Replace("'", "''") & "'"
+                    sSQL_text = "set nocount on select xtype from dbo.sysobjects where name = '" & objName.ToString.Replace("'", "''") & "'"
 
                     ds = Lagoon.QueryString("xtype", sSQL_text, dbname, 30)
 
@@ -421,14 +419,12 @@ Partial Public Class frmDBbreakdown
                     Dim j As Integer = InStr(mObject.ToString(), ".")
                     ' Same owner handling as in "a" mode, and the same requirement that the item
                     ' contain a dot.
-                    s = Mid(mObject, j + 1) 'a name without the owner
+                    shortName = Mid(mObject, j + 1) 'a name without the owner
                     Dim objOwner As String = String.Empty
                     objOwner = Mid(mObject, 1, j - 1)
 
                     If String.Compare(objOwner.ToString, "dbo", True, System.Globalization.CultureInfo.CurrentUICulture) = 0 Then
-                        mObject = s
-                    Else
-                        mObject = mObject
+                        mObject = shortName
                     End If
 
                     StatusForm.Label2.Text = mObject.ToString

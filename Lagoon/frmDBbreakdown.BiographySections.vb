@@ -484,10 +484,10 @@ Partial Public Class frmDBbreakdown
                         sRet = sRet & "</tr>"
                         If blnBigReport Then
                             Dim ix As Integer
-                            Dim vew As String
+                            Dim viewName As String
                             ix = InStr(mObject.ToString, ".")
-                            vew = Mid(mObject, ix + 1)
-                            DS = Common.QueryString("xxx", Common.ViewRPT(vew), dbname, 30)
+                            viewName = Mid(mObject, ix + 1)
+                            DS = Common.QueryString("xxx", Common.ViewRPT(viewName), dbname, 30)
                         End If
 
                         If Not DS Is Nothing AndAlso DS.Tables.Count > 0 Then
@@ -729,11 +729,11 @@ Partial Public Class frmDBbreakdown
                         sRet = sRet & "</tr>"
                         If blnBigReport Then
                             Dim ix As Integer
-                            Dim frmname As String
+                            Dim functionName As String
                             ix = InStr(mObject.ToString, ".")
-                            frmname = Mid(mObject, ix + 1)
+                            functionName = Mid(mObject, ix + 1)
                             ' Only the part after the first dot is passed as the function name.
-                            DS = Common.QueryString("xxx", Common.FunctionParamsRPT(frmname), dbname, 30)
+                            DS = Common.QueryString("xxx", Common.FunctionParamsRPT(functionName), dbname, 30)
                         End If
 
                         If Not DS Is Nothing AndAlso DS.Tables.Count > 0 Then

@@ -555,7 +555,7 @@ Partial Public Class frmDBbreakdown
 
         ' Only when no child windows remain is the shared child list cleared and winX and winY
         ' advanced. The <= test also covers a negative count.
-        If CountChildWindows(F1) <= 0 Then
+        If CountChildWindows(mainForm) <= 0 Then
             SetActiveNodeToRoot(True)
             arrChildren.Clear()
             winX += 1

@@ -271,15 +271,15 @@ Public Class frmGridChild
 
     Private Sub DataGrid1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles DataGrid1.MouseDown
         Dim sModalmsg As String
-        Dim g As DialogResult
+        Dim answer As DialogResult
 
         Try
             sModalmsg = "Save Contents to HTML?"
             If e.Button = MouseButtons.Right Then
 
-                g = MessageBox.Show(Me, sModalmsg, "Action", MessageBoxButtons.YesNo)
+                answer = MessageBox.Show(Me, sModalmsg, "Action", MessageBoxButtons.YesNo)
 
-                If g = DialogResult.Yes Then
+                If answer = DialogResult.Yes Then
                     ' The file is named after sQName, e.g. "SPIDS.htm" for the live list.
                     Call SaveDataGridToHTML.SaveDataGridContentsToHTML(DataGrid1, sQName & ".htm", sSRX & " - " & sQName, "t")
 
@@ -394,25 +394,25 @@ Public Class frmGridChild
             dgts.MappingName = sName
             ' Widths total 100 + 125 + 400 = 625 pixels, wider than the 568-pixel grid, so the
             ' grid scrolls horizontally. Mapping names must match the result columns exactly.
-            Dim colstyleID As DataGridTextBoxColumn = New DataGridTextBoxColumn
+            Dim colStyle As DataGridTextBoxColumn
 
-            colstyleID = New DataGridTextBoxColumn
-            colstyleID.MappingName = "SPID"
-            colstyleID.HeaderText = "SPID"
-            colstyleID.Width = 100
-            dgts.GridColumnStyles.Add(colstyleID)
+            colStyle = New DataGridTextBoxColumn
+            colStyle.MappingName = "SPID"
+            colStyle.HeaderText = "SPID"
+            colStyle.Width = 100
+            dgts.GridColumnStyles.Add(colStyle)
 
-            colstyleID = New DataGridTextBoxColumn
-            colstyleID.MappingName = "# of Locks"
-            colstyleID.HeaderText = "# of Locks"
-            colstyleID.Width = 125
-            dgts.GridColumnStyles.Add(colstyleID)
+            colStyle = New DataGridTextBoxColumn
+            colStyle.MappingName = "# of Locks"
+            colStyle.HeaderText = "# of Locks"
+            colStyle.Width = 125
+            dgts.GridColumnStyles.Add(colStyle)
 
-            colstyleID = New DataGridTextBoxColumn
-            colstyleID.MappingName = "InputBuffer"
-            colstyleID.HeaderText = "InputBuffer"
-            colstyleID.Width = 400
-            dgts.GridColumnStyles.Add(colstyleID)
+            colStyle = New DataGridTextBoxColumn
+            colStyle.MappingName = "InputBuffer"
+            colStyle.HeaderText = "InputBuffer"
+            colStyle.Width = 400
+            dgts.GridColumnStyles.Add(colStyle)
 
             If Me.chkBlackMode.CheckState = CheckState.Checked Then
 
@@ -510,7 +510,7 @@ Public Class frmGridChild
         Try
             Call ManageChildTag(Me.Tag.ToString, 1)
             ' When no child windows are left, the cascade restarts at 1,1.
-            If CountChildWindows(F1) <= 0 Then
+            If CountChildWindows(mainForm) <= 0 Then
 
                 Call SetActiveNodeToRoot(True)
                 arrChildren.Clear()

@@ -85,9 +85,9 @@ Public Class frmOptions
         Try
             ' An empty box stores defaultBioPath, never an empty string.
             If txtBioPath.Text.Length > 0 Then
-                SaveOptions = WriteToRegistry(RegistryHive.LocalMachine, "SOFTWARE\FensaRel\Odessa\options", "biosavepath", txtBioPath.Text.ToString)
+                SaveOptions = WriteToRegistry(RegistryHive.LocalMachine, "SOFTWARE\FensaRel\Odessa\options", "biosavepath", txtBioPath.Text)
             Else
-                SaveOptions = WriteToRegistry(RegistryHive.LocalMachine, "SOFTWARE\FensaRel\Odessa\options", "biosavepath", defaultBioPath.ToString)
+                SaveOptions = WriteToRegistry(RegistryHive.LocalMachine, "SOFTWARE\FensaRel\Odessa\options", "biosavepath", defaultBioPath)
             End If
 
             ' Stored as the text "True" or "False"; Load compares it ignoring case.
@@ -121,7 +121,7 @@ Public Class frmOptions
 
             ' CheckState 1 is Checked. The box still holds its designer value here, so this only
             ' sets the starting enabled state.
-            If chkUseSavePath.CheckState = 1 Then
+            If chkUseSavePath.CheckState = CheckState.Checked Then
                 txtBioPath.Enabled = True
                 btnBioPath.Enabled = True
             Else
@@ -131,7 +131,7 @@ Public Class frmOptions
 
             ' Setting Checked here raises CheckedChanged, which enables the path controls; the
             ' block above covers Unchecked, which raises no event.
-            If String.Compare(ReadRegValue(RegistryHive.LocalMachine, "SOFTWARE\FensaRel\Odessa\options", "biosave", "").ToString, "True", True) = 0 Then
+            If String.Compare(ReadRegValue(RegistryHive.LocalMachine, "SOFTWARE\FensaRel\Odessa\options", "biosave", ""), "True", True) = 0 Then
                 chkUseSavePath.CheckState = CheckState.Checked
             Else
                 chkUseSavePath.CheckState = CheckState.Unchecked
@@ -152,7 +152,7 @@ Public Class frmOptions
     Private Sub btnDefaults_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDefaults.Click
         Try
             rbDefault.Checked = True
-            txtBioPath.Text = defaultBioPath.ToString
+            txtBioPath.Text = defaultBioPath
         Catch ex As Exception
             If Err.Number Then
                 ErrHandler(Err.Number, Err.Description, System.Reflection.MethodInfo.GetCurrentMethod.Name.ToString)
@@ -173,7 +173,7 @@ Public Class frmOptions
             Exit Sub
         End If
 
-        If txtBioPath.Text.Length = 0 And chkUseSavePath.CheckState = 1 Then
+        If txtBioPath.Text.Length = 0 And chkUseSavePath.CheckState = CheckState.Checked Then
             MsgBox("You must either, Define a folder where to save Biographies OR " & _
                     "Uncheck the 'Save Path for Biographies' checkbox", _
                     MsgBoxStyle.Exclamation, mInfoMessageTitle)
@@ -195,7 +195,7 @@ Public Class frmOptions
             fbd.ShowNewFolderButton = True
             fbd.Description = "Select a folder to save this report. Remember files are overwritten if they have the same name."
             ' 1 is DialogResult.OK.
-            If fbd.ShowDialog = 1 Then
+            If fbd.ShowDialog = DialogResult.OK Then
                 ' Strips leading and trailing spaces from the chosen folder.
                 txtBioPath.Text = LTrim(RTrim(fbd.SelectedPath))
             End If
@@ -210,7 +210,7 @@ Public Class frmOptions
     Private Sub chkUseSavePath_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkUseSavePath.CheckedChanged
         Try
             ' CheckState 1 is Checked; Indeterminate counts as off.
-            If chkUseSavePath.CheckState = 1 Then
+            If chkUseSavePath.CheckState = CheckState.Checked Then
                 txtBioPath.Enabled = True
                 btnBioPath.Enabled = True
             Else

@@ -10,7 +10,7 @@ Public Class MainWindowTests
         Dim f As New frmMain
         f.Show()
         Application.DoEvents()
-        Assert.Same(f, Common.F1)
+        Assert.Same(f, Common.mainForm)
         Assert.NotNull(Common.arrChildren)
         Assert.Contains("TableSchema", Common.sScripts)
         Dim root As TreeNode = f.XTree.Nodes(0)
